@@ -12,11 +12,11 @@ Public Class ObbeRaTests
     <Fact>
     Public Sub O1_StartListsTheRegisteredPort()
         RegisterPort("COM_TEST1")
-        Dim ui As New Ui(Sub() ObbeRa.My.MyApplication.Main(New String() {}))
-        Dim form = Ui.FormOf(Of Form1)()
-        Ui.WaitFor(Function() ui.Said("Please connect your Selratec"))
+        Dim app As New Ui(Sub() ObbeRa.My.MyApplication.Main(New String() {}))
+        Dim form = app.FormOf(Of Form1)()
+        Ui.WaitFor(Function() app.Said("Please connect your Selratec"))
         Ui.WaitFor(Function() Ui.OnUi(form, Function() form.ComboBox1.Text) = "COM_TEST1")
         Assert.Contains("COM_TEST1", Ui.OnUi(form, Function() form.ComboBox1.Items.Cast(Of String).ToList()))
-        ui.Close(form)
+        app.Close(form)
     End Sub
 End Class

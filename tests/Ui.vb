@@ -2,44 +2,85 @@ Imports System.Reflection
 Imports System.Threading
 
 ''' <summary>
-''' Runs a program's forms on their own STA thread, as the program would, and answers the
-''' message boxes that they show, keeping each box's text.
+''' Runs a program on its own STA thread, as the program would, and answers the dialogs that it
+''' opens as they appear: message boxes (their text is kept) with Reply, file dialogs with
+''' FileName, and the program's own dialogs with the handler a test gives for their type.
 ''' </summary>
 Public Class Ui
     Public ReadOnly Messages As New List(Of String)
-    Private ReadOnly uiThread As Thread
+    ''' <summary>The answer to message boxes: OK, or Yes where a test wants it.</summary>
+    Public Reply As DialogResult = DialogResult.OK
+    ''' <summary>The file that file dialogs choose; Nothing cancels them.</summary>
+    Public FileName As String
+    Private ReadOnly handlers As New Dictionary(Of Type, Action(Of Form))
+    Private ReadOnly answered As New HashSet(Of Form)
     Private ReadOnly watcher As System.Threading.Timer
+    ' The forms of earlier runs, which FormOf passes over.
+    Private ReadOnly earlier As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList()
 
     Public Sub New(start As Action)
-        uiThread = New Thread(Sub() start())
+        Dim uiThread As New Thread(Sub() start())
         uiThread.SetApartmentState(ApartmentState.STA)
         uiThread.IsBackground = True
         uiThread.Start()
-        watcher = New System.Threading.Timer(AddressOf AnswerBoxes, Nothing, 50, 50)
+        watcher = New System.Threading.Timer(AddressOf AnswerDialogs, Nothing, 50, 50)
     End Sub
 
-    Private Sub AnswerBoxes(state As Object)
+    ''' <summary>Answers each dialog of type T, on its UI thread, with the handler.</summary>
+    Public Sub Answer(Of T As Form)(handler As Action(Of T))
+        SyncLock handlers
+            handlers(GetType(T)) = Sub(f) handler(CType(f, T))
+        End SyncLock
+    End Sub
+
+    Private Sub AnswerDialogs(state As Object)
         Try
             For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
-                If f.GetType().Name = "MessageBoxForm" AndAlso f.IsHandleCreated Then
-                    f.BeginInvoke(Sub() CloseBox(f))
+                If answered.Contains(f) AndAlso Not f.Visible Then answered.Remove(f)
+                If Not f.IsHandleCreated OrElse answered.Contains(f) Then Continue For
+                Dim name As String = f.GetType().Name
+                Dim handler As Action(Of Form) = Nothing
+                SyncLock handlers
+                    handlers.TryGetValue(f.GetType(), handler)
+                End SyncLock
+                If name = "MessageBoxForm" OrElse name = "DialogForm" OrElse handler IsNot Nothing Then
+                    answered.Add(f)
+                    f.BeginInvoke(Sub() AnswerOne(f, handler))
                 End If
             Next
-        Catch ex As InvalidOperationException
+        Catch ex As Exception
+            ' A form closed while it was looked at; the next pass looks again.
         End Try
     End Sub
 
-    Private Sub CloseBox(f As Form)
-        If f.IsDisposed OrElse Not f.Visible Then Return
-        Dim text = f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f)
-        SyncLock Messages
-            Messages.Add(CStr(text))
-        End SyncLock
-        f.DialogResult = DialogResult.OK
+    Private Sub AnswerOne(f As Form, handler As Action(Of Form))
+        If f.IsDisposed OrElse Not f.Visible Then
+            answered.Remove(f)
+            Return
+        End If
+        Dim flags = BindingFlags.NonPublic Or BindingFlags.Instance
+        Select Case f.GetType().Name
+            Case "MessageBoxForm"
+                SyncLock Messages
+                    Messages.Add(CStr(f.GetType().GetField("msgbox_text", flags).GetValue(f)))
+                End SyncLock
+                f.DialogResult = Reply
+            Case "DialogForm"
+                Dim owner = f.GetType().GetFields(flags).First(Function(fi) GetType(CommonDialog).IsAssignableFrom(fi.FieldType)).GetValue(f)
+                If FileName Is Nothing Then
+                    f.DialogResult = DialogResult.Cancel
+                Else
+                    ' Typed into the dialog's name box and accepted, as a user does.
+                    CType(GetType(FileDialog).GetField("fileNameComboBox", flags).GetValue(owner), ComboBox).Text = FileName
+                    CType(GetType(FileDialog).GetField("openSaveButton", flags).GetValue(owner), Button).PerformClick()
+                End If
+            Case Else
+                handler(f)
+        End Select
     End Sub
 
     ''' <summary>Waits until the condition holds, or fails after the timeout.</summary>
-    Public Shared Sub WaitFor(condition As Func(Of Boolean), Optional seconds As Integer = 20)
+    Public Shared Sub WaitFor(condition As Func(Of Boolean), Optional seconds As Integer = 30)
         Dim until = DateTime.Now.AddSeconds(seconds)
         While Not condition()
             If DateTime.Now > until Then Throw New TimeoutException("condition not met")
@@ -54,22 +95,31 @@ Public Class Ui
     End Function
 
     ''' <summary>The open form of the given type, once it is shown.</summary>
-    Public Shared Function FormOf(Of T As Form)() As T
+    Public Function FormOf(Of T As Form)() As T
         Dim found As T = Nothing
         WaitFor(Function()
-                    found = Application.OpenForms.OfType(Of T).FirstOrDefault()
-                    Return found IsNot Nothing AndAlso found.IsHandleCreated
+                    found = Application.OpenForms.OfType(Of T).FirstOrDefault(Function(f) f.IsHandleCreated AndAlso Not f.IsDisposed AndAlso Not earlier.Contains(f))
+                    Return found IsNot Nothing
                 End Function)
         Return found
     End Function
 
-    ''' <summary>Runs work on the form's UI thread and returns its result.</summary>
+    ''' <summary>Runs work on the form's UI thread: posted, since Mono's Invoke may run it here while the form is new.</summary>
     Public Shared Function OnUi(Of R)(f As Control, work As Func(Of R)) As R
-        Return CType(f.Invoke(work), R)
+        Return CType(f.EndInvoke(f.BeginInvoke(work)), R)
     End Function
 
+    Public Shared Sub OnUi(f As Control, work As Action)
+        f.EndInvoke(f.BeginInvoke(work))
+    End Sub
+
+    ''' <summary>Waits until the condition, read on the form's UI thread, holds.</summary>
+    Public Shared Sub WaitOnUi(f As Control, condition As Func(Of Boolean), Optional seconds As Integer = 30)
+        WaitFor(Function() OnUi(f, condition), seconds)
+    End Sub
+
     Public Sub Close(f As Form)
-        f.Invoke(Sub() f.Close())
+        If Not f.IsDisposed Then OnUi(f, Sub() f.Close())
         watcher.Dispose()
     End Sub
 End Class

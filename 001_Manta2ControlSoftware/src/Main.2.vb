@@ -23,7 +23,7 @@ Partial Public Class Main
 		Try     'default value in case we get an exception
 			' CurrentDeployment throws when the app was not installed through ClickOnce, which is
 			' why the catch supplies a fixed version.
-			Dim applicationVersion As Version = ApplicationDeployment.CurrentDeployment.CurrentVersion
+			Dim applicationVersion As Version = DeployedVersion()
 			Dim versionString As String = String.Format("{0}", applicationVersion)
 			ProdVer = versionString
 		Catch
@@ -56,6 +56,12 @@ Partial Public Class Main
 			HandleError(Name, ex, LOGASEVENT)
 		End Try
 	End Sub
+
+	' Kept apart from Main_Load so that a runtime without ClickOnce (Mono) fails to load the type
+	' inside Main_Load's Try, which then supplies the fixed version.
+	Private Function DeployedVersion() As Version
+		Return ApplicationDeployment.CurrentDeployment.CurrentVersion
+	End Function
 
 	Private Sub Main_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
 		Try

@@ -170,7 +170,7 @@ Partial Public Class Main
         Calibrate_Click(sender, e)
     End Sub
 
-    Private Sub ClearScreen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClearScreen2.Click
+    Private Sub ClearScreen_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ClearScreen2.Click, ClearScreen.Click
         ListView1.Items.Clear()
         ListView2.Items.Clear()
     End Sub
@@ -244,6 +244,35 @@ Partial Public Class Main
     Private bpFormShowing As Boolean = False
     Private displayIsChanged As Boolean = False
 
+    Public serNumber As String = ""
+
+    ' The forms that Main reaches as Me.X are their default instances.
+    Private ReadOnly Property Graphs As Graphs
+        Get
+            Return My.Forms.Graphs
+        End Get
+    End Property
+    Private ReadOnly Property SensorInfo As SensorInfo
+        Get
+            Return My.Forms.SensorInfo
+        End Get
+    End Property
+    Private ReadOnly Property NewMantaLog As NewMantaLog
+        Get
+            Return My.Forms.NewMantaLog
+        End Get
+    End Property
+    Private ReadOnly Property CommandPrompt As CommandPrompt
+        Get
+            Return My.Forms.CommandPrompt
+        End Get
+    End Property
+    Private ReadOnly Property TimeSet As TimeSet
+        Get
+            Return My.Forms.TimeSet
+        End Get
+    End Property
+
     Public receivingFiles As Boolean = False
     Public viewingFiles As Boolean = False
     Friend WithEvents FileToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
@@ -271,7 +300,7 @@ Partial Public Class Main
     End Sub
 
 
-    Private Sub Logging_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub Logging_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Logging.Click
         ' Passing the string "Nothing" as sender forces logging off without toggling loggingIsOn.
         If sender.Equals("Nothing") = False Then
             If loggingIsOn = False Then
@@ -308,7 +337,7 @@ Partial Public Class Main
             SendSerialData(commandsToExecute)
         End If
     End Sub
-    Private Sub CalRecordToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub CalRecordToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CalRecordToolStripMenuItem.Click
         If TestMantaConnected(True) = True Then
             ' A single-file queue. Setting viewingFiles makes WriteFile open the viewer instead of
             ' writing to disk.
@@ -344,7 +373,7 @@ Partial Public Class Main
         End Try
 
     End Sub
-    Private Sub TurnCirculatorOn_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub TurnCirculatorOn_Click(ByVal sender As Object, ByVal e As EventArgs) Handles TurnCirculatorOn.Click
         Try
             If circulatorIsOn = True Then
                 commandsToExecute = "circ -off"
@@ -432,7 +461,7 @@ Partial Public Class Main
             ScrollIntervalCustom.Checked = True
         End If
     End Sub
-    Private Sub LoggingIntervalToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub LoggingIntervalToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles LoggingIntervalToolStripMenuItem.Click
         LoggingSetup.LogFile = logFileName
         LoggingSetup.Interval = loggingInterval
 
@@ -456,7 +485,7 @@ Partial Public Class Main
             End If
         End If
     End Sub
-    Private Sub ScrollIntervalToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub ScrollIntervalToolStripMenuItem_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ScrollIntervalToolStripMenuItem.Click
         ScrollSetup.Interval = savedSettings.ScrollInterval.ToString
         If ScrollSetup.ShowDialog() = Windows.Forms.DialogResult.OK Then
             ' No catch here: an interval that is not a number or is above 65535 throws.

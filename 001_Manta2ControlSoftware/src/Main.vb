@@ -119,7 +119,7 @@ Partial Public Class Main
         End If
     End Sub
 
-    Private Sub ManageMantaFilesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ManageMantaFilesToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ManageMantaFilesToolStripMenuItem.Click
         FileForm.exportAll = False
         showFileForm()
     End Sub
@@ -454,7 +454,7 @@ Partial Public Class Main
 
     End Sub
 
-    Private Sub ChangeCOMPortToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ChangeCOMPortToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ChangeCOMPortToolStripMenuItem.Click
         ' mantaInitialized is cleared while the dialog is open and restored from this copy if the
         ' user cancels.
         Dim initMantaInitialized As Boolean = mantaInitialized
@@ -629,7 +629,7 @@ Partial Public Class Main
             End Try
         End If
     End Sub
-    Private Sub GraphingToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub GraphingToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles GraphingToolStripMenuItem.Click
         If Me.TestMantaConnected(True) Then
             Try
                 ' The graph window is shown only once initialized; otherwise the click does
@@ -657,7 +657,7 @@ Partial Public Class Main
         End Try
     End Sub
 
-    Private Sub TakeaSnapshot_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TakeaSnapshotWithAnnotate.Click
+    Private Sub TakeaSnapshot_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TakeaSnapshotWithAnnotate.Click, TakeaSnapshot.Click
         Dim currentButton As Button
         If Me.TestMantaConnected(True) Then
             Try

@@ -91,7 +91,7 @@ Public Class NewMantaLog
                 End If
 
                 ' The list has only two columns, so only the name and the "0" field are shown.
-                Dim item1 As New ListViewItem(New String() {TextBox1.Text, "0", "log", Month(Now()).ToString + "-" + Day(Now()).ToString + "-" + (Year(Now()).ToString.Substring(2))})
+                Dim item1 As New ListViewItem(New String() {TextBox1.Text, "0", "log", Month(Now()).ToString + "-" + DateAndTime.Day(Now()).ToString + "-" + (Year(Now()).ToString.Substring(2))})
                 Dim i As Integer
                 For i = 0 To ListView1.Items.Count - 1
                     ListView1.Items(i).Selected = False
