@@ -550,6 +550,24 @@ Partial Public Class Main
 	End Sub
 
 	''' <summary>
+	''' Stands in under Mono for SerialPort.DataReceived, which Mono never raises: while mantaPort is
+	''' open and bytes wait, it calls DataReceived as the event would.
+	''' </summary>
+	Private Sub WatchSerialPort()
+		While Not IsDisposed
+			Try
+				If IsHandleCreated AndAlso mantaPort.IsOpen AndAlso mantaPort.BytesToRead > 0 Then
+					DataReceived(mantaPort, Nothing)
+				Else
+					Thread.Sleep(20)
+				End If
+			Catch ex As Exception
+				Thread.Sleep(20)
+			End Try
+		End While
+	End Sub
+
+	''' <summary>
 	''' usingBT counts Bluetooth connections rather than holding a flag; comsOpen treats any nonzero
 	''' count as open.
 	''' </summary>

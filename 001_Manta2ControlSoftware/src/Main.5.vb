@@ -297,6 +297,12 @@ Partial Public Class Main
         gpsTimeoutTimer.Interval = 2000
         keepAliveTimer = New System.Windows.Forms.Timer
         keepAliveTimer.Interval = 5000
+        ' Mono never raises SerialPort.DataReceived; there a background thread stands in for it.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then
+            Dim watcher As New Thread(AddressOf WatchSerialPort)
+            watcher.IsBackground = True
+            watcher.Start()
+        End If
     End Sub
 
 

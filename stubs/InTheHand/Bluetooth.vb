@@ -1,7 +1,7 @@
 ' Stand-in for the Bluetooth library that DiscoveryForm was written for (its 3.x release is not
 ' served, and the served 4.x lacks these members). There is no Bluetooth radio here: the one
 ' device it finds is the probe's stand-in, and a connection to it is a TCP connection on this
-' machine. The environment variable SELRATEC_BT_PORT names the stand-in's port (default 5151).
+' machine. The environment variable SELRATEC_BT_PORT names the stand-in's port (default 5150).
 Imports System.Net.Sockets
 
 Namespace InTheHand.Net
@@ -58,7 +58,7 @@ Namespace InTheHand.Net.Sockets
         ''' <summary>The probe's stand-in, at the address that carries its TCP port.</summary>
         Public Function DiscoverDevices(maxDevices As Integer, authenticated As Boolean, remembered As Boolean, unknown As Boolean, discoverableOnly As Boolean) As BluetoothDeviceInfo()
             Dim port As String = Environment.GetEnvironmentVariable("SELRATEC_BT_PORT")
-            Dim probe As New BluetoothDeviceInfo(New InTheHand.Net.BluetoothAddress(If(String.IsNullOrEmpty(port), 5151, CLng(port))))
+            Dim probe As New BluetoothDeviceInfo(New InTheHand.Net.BluetoothAddress(If(String.IsNullOrEmpty(port), 5150, CLng(port))))
             probe.DeviceName = "Selratec " & probe.DeviceAddress.Value
             Return {probe}
         End Function
