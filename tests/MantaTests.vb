@@ -1,7 +1,7 @@
 Imports System.IO
 Imports Manta2_Control_Software
 
-Public Class MantaTests
+Partial Public Class MantaTests
     Implements IDisposable
 
     Shared ReadOnly SettingsPath As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.Personal), "mySettings.xml")
@@ -9,6 +9,7 @@ Public Class MantaTests
     ReadOnly work As String = Path.Combine(Path.GetTempPath(), "manta-" & Guid.NewGuid().ToString("N"))
     Private app As Ui
     Private main As Main
+    Private probe As ProbeStandIn
 
     Public Sub New()
         Directory.CreateDirectory(work)
@@ -28,14 +29,18 @@ Public Class MantaTests
         Ui.WaitOnUi(main, Function() main.Visible)
     End Sub
 
-    Function Settings(scrollInterval As Integer, snapshot As String) As String
+    Function Settings(scrollInterval As Integer, snapshot As String, Optional port As String = "COM1") As String
         Return "<?xml version=""1.0""?><mantaSettings><snapshotFileLocation>" & snapshot & "</snapshotFileLocation>" &
-            "<exportFolderLocation>" & work & "</exportFolderLocation><selectedPort>COM1</selectedPort>" &
+            "<exportFolderLocation>" & work & "</exportFolderLocation><selectedPort>" & port & "</selectedPort>" &
             "<scrollInterval>" & scrollInterval & "</scrollInterval></mantaSettings>"
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If app IsNot Nothing Then app.Close(main)
+        If app IsNot Nothing Then
+            If Not main.IsDisposed Then Ui.OnUi(main, Sub() main.mantaPort.Close())
+            app.Close(main)
+        End If
+        If probe IsNot Nothing Then probe.Dispose()
         If savedSettings Is Nothing Then File.Delete(SettingsPath) Else File.WriteAllText(SettingsPath, savedSettings)
         Directory.Delete(work, True)
     End Sub

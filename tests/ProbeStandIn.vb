@@ -16,23 +16,40 @@ Public Class ProbeStandIn
     Private ReadOnly logPath As String = Path.Combine(folder, "received.log")
     Private ReadOnly proc As Process
 
-    Public Sub New()
+    Public Sub New(Optional withSerial As Boolean = True)
         Directory.CreateDirectory(folder)
         SerialPath = Path.Combine(folder, "COM7")
+        Port = FreePort()
+        If withSerial Then
+            ' The stand-in registers its port; this process keeps its own view of the registry,
+            ' so the same value is written here too, through the key's name as the programs open it.
+            Registry.LocalMachine.CreateSubKey("HARDWARE\DEVICEMAP\SERIALCOMM").Dispose()
+            Using key = Registry.LocalMachine.OpenSubKey("HARDWARE\DEVICEMAP\SERIALCOMM\", True)
+                key.SetValue("\Device\Serial0", SerialPath)
+                key.Flush()
+            End Using
+        End If
+        proc = Process.Start(New ProcessStartInfo("mono", "SelratecProbe.exe --port " & Port & " --log " & logPath & If(withSerial, " --serial " & SerialPath, "")) With {
+            .UseShellExecute = False, .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory})
+        Ui.WaitFor(Function() If(withSerial, File.Exists(SerialPath), Listening(Port)))
+    End Sub
+
+    Public Shared Function FreePort() As Integer
         Dim free As New TcpListener(IPAddress.Loopback, 0)
         free.Start()
-        Port = CType(free.LocalEndpoint, IPEndPoint).Port
+        FreePort = CType(free.LocalEndpoint, IPEndPoint).Port
         free.Stop()
-        ' The stand-in registers its port; this process keeps its own view of the registry, so the
-        ' same value is written here too.
-        Using key = Registry.LocalMachine.CreateSubKey("HARDWARE\DEVICEMAP\SERIALCOMM")
-            key.SetValue("\Device\Serial0", SerialPath)
-            key.Flush()
-        End Using
-        proc = Process.Start(New ProcessStartInfo("mono", "SelratecProbe.exe --port " & Port & " --serial " & SerialPath & " --log " & logPath) With {
-            .UseShellExecute = False, .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory})
-        Ui.WaitFor(Function() File.Exists(SerialPath))
-    End Sub
+    End Function
+
+    Public Shared Function Listening(port As Integer) As Boolean
+        Try
+            Using client As New TcpClient("127.0.0.1", port)
+                Return True
+            End Using
+        Catch ex As SocketException
+            Return False
+        End Try
+    End Function
 
     ''' <summary>The lines the probe has received so far.</summary>
     Public Function Received() As List(Of String)

@@ -15,11 +15,12 @@ Public Class Ui
     Private ReadOnly handlers As New Dictionary(Of Type, Action(Of Form))
     Private ReadOnly answered As New HashSet(Of Form)
     Private ReadOnly watcher As System.Threading.Timer
+    Private ReadOnly uiThread As Thread
     ' The forms of earlier runs, which FormOf passes over.
     Private ReadOnly earlier As List(Of Form) = Application.OpenForms.Cast(Of Form).ToList()
 
     Public Sub New(start As Action)
-        Dim uiThread As New Thread(Sub() start())
+        uiThread = New Thread(Sub() start())
         uiThread.SetApartmentState(ApartmentState.STA)
         uiThread.IsBackground = True
         uiThread.Start()
@@ -106,20 +107,35 @@ Public Class Ui
 
     ''' <summary>Runs work on the form's UI thread: posted, since Mono's Invoke may run it here while the form is new.</summary>
     Public Shared Function OnUi(Of R)(f As Control, work As Func(Of R)) As R
-        Return CType(f.EndInvoke(f.BeginInvoke(work)), R)
+        Return CType(f.EndInvoke(Posted(f, work)), R)
     End Function
 
     Public Shared Sub OnUi(f As Control, work As Action)
-        f.EndInvoke(f.BeginInvoke(work))
+        f.EndInvoke(Posted(f, work))
     End Sub
+
+    Private Shared Function Posted(f As Control, work As [Delegate]) As IAsyncResult
+        Dim result = f.BeginInvoke(work)
+        If Not result.AsyncWaitHandle.WaitOne(60000) Then Throw New TimeoutException("the UI thread did not run the work")
+        Return result
+    End Function
 
     ''' <summary>Waits until the condition, read on the form's UI thread, holds.</summary>
     Public Shared Sub WaitOnUi(f As Control, condition As Func(Of Boolean), Optional seconds As Integer = 30)
         WaitFor(Function() OnUi(f, condition), seconds)
     End Sub
 
+    ''' <summary>Closes the program: every window it still shows, then its main form.</summary>
     Public Sub Close(f As Form)
-        If Not f.IsDisposed Then OnUi(f, Sub() f.Close())
         watcher.Dispose()
+        If Not f.IsDisposed Then
+            OnUi(f, Sub()
+                        For Each other In Application.OpenForms.Cast(Of Form).Except(earlier).Where(Function(o) o IsNot f).ToList()
+                            other.Close()
+                        Next
+                        f.Close()
+                    End Sub)
+        End If
+        uiThread.Join(10000)
     End Sub
 End Class

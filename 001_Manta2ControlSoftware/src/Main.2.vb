@@ -219,6 +219,8 @@ Partial Public Class Main
 						mantaPort.Close()
 						mantaInitialized = False
 						TestMantaConnected(True)
+						' With the port closed no data can clear the loss, so the search starts here.
+						initTimeoutTimer.Start()
 					Else
 						TestMantaConnected(False)
 					End If

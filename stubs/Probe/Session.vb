@@ -114,7 +114,7 @@ Public Class Session
         End If
         Select Case verb
             Case "ver"
-                Reply("Selratec Multiprobe V6.96")
+                Reply("Selratec Multiprobe V6.96 2026-11-30")
             Case "scroll", "scr"
                 scrollOn = Array.IndexOf(words, "-off") < 0
                 Dim t As Integer = Array.IndexOf(words, "-t")
