@@ -127,7 +127,6 @@ Public Class Ui
 
     ''' <summary>Closes the program: every window it still shows, then its main form.</summary>
     Public Sub Close(f As Form)
-        watcher.Dispose()
         If Not f.IsDisposed Then
             OnUi(f, Sub()
                         For Each other In Application.OpenForms.Cast(Of Form).Except(earlier).Where(Function(o) o IsNot f).ToList()
@@ -136,6 +135,12 @@ Public Class Ui
                         f.Close()
                     End Sub)
         End If
-        uiThread.Join(10000)
+        ' Under Mono a program's message loop may go on after its main form closes, when it is not
+        ' the first in this process; its thread is ended, so that its timers stop with it.
+        If Not uiThread.Join(5000) Then
+            uiThread.Abort()
+            uiThread.Join(10000)
+        End If
+        watcher.Dispose()
     End Sub
 End Class
