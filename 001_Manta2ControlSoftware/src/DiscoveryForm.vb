@@ -252,7 +252,9 @@ Partial Public Class DiscoveryForm
         'this is needed because we are accessing the user interface possibly from another thread or something like that
         ' It could also just be part of a try catch block.
         ' don't understand the meaning of the InvokeRequired its only been known to cause me trouble.
-        If (textBoxReceive.InvokeRequired) Then
+        ' The form is asked, not the hidden textBoxReceive: under Mono a control that has no
+        ' handle never requires Invoke, and Main would then be another thread's default instance.
+        If (InvokeRequired) Then
             Dim d As New ReceiveAppendCallback(AddressOf receiveAppend)
             ' Invoke is synchronous, so the reading thread waits until the main window has taken
             ' the text.

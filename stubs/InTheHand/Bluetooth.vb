@@ -72,8 +72,29 @@ Namespace InTheHand.Net.Sockets
         End Sub
 
         Public Function GetStream() As NetworkStream
-            Return tcp.GetStream()
+            If stream Is Nothing Then stream = New FrameStream(tcp.Client)
+            Return stream
         End Function
+
+        Private stream As FrameStream
+
+        ''' <summary>
+        ''' Hands on at most one short frame a read, as a Bluetooth serial link delivers its data.
+        ''' Mono's StreamReader, which DiscoveryForm reads 100 characters at a time through, holds
+        ''' back what it has read beyond those until more data comes; frames of that size leave it
+        ''' nothing to hold back.
+        ''' </summary>
+        Private Class FrameStream
+            Inherits NetworkStream
+
+            Public Sub New(socket As Socket)
+                MyBase.New(socket, False)
+            End Sub
+
+            Public Overrides Function Read(buffer As Byte(), offset As Integer, size As Integer) As Integer
+                Return MyBase.Read(buffer, offset, Math.Min(size, 100))
+            End Function
+        End Class
 
         Public Sub Close()
             tcp.Close()
