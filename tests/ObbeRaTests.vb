@@ -80,6 +80,27 @@ Public Class ObbeRaTests
     End Sub
 
     <Fact>
+    Public Sub O4_DownloadIsRefusedByTheLicenceCheck()
+        Using web As New WebStandIn()
+            ObbeRa.My.MySettings.Default("RecordsURL") = web.Url & "dashboard/selratec_url/get_records/index/"
+            Dim saved = ObbeRa.My.MySettings.Default.LastKey
+            ObbeRa.My.MySettings.Default.LastKey = "AAAAA-BBBBB"
+            Start()
+            Assert.Equal("AAAAA-BBBBB", Ui.OnUi(form, Function() form.LicenceEdit.Text))
+            Ui.OnUi(form, Sub()
+                              form.SNEdit.Text = "20231187"
+                              form.LicenceEdit.Text = "CCCCC-DDDDD"
+                              form.OnlineUpdateBtn.PerformClick()
+                          End Sub)
+            Ui.WaitFor(Function() app.Said("FAILED to download algorithms"))
+            Assert.Equal("GET /dashboard/selratec_url/get_records/index/" & Crypto.AES_Encrypt("20231187", form.myKey, form.myIV) & "/" & Crypto.AES_Encrypt("CCCCC-DDDDD", form.myKey, form.myIV), web.Received().Last())
+            Assert.Equal("AAAAA-BBBBB", ObbeRa.My.MySettings.Default.LastKey)
+            ObbeRa.My.MySettings.Default.LastKey = saved
+            ObbeRa.My.MySettings.Default.Save()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub O5_TypeFillsTheSetsAndChoosingOneEnablesUpload()
         Start()
         Connect()
@@ -114,4 +135,38 @@ Public Class ObbeRaTests
         Assert.DoesNotContain(probe.Received(), Function(l) l.StartsWith("cf 12"))
     End Sub
 
+    <Fact>
+    Public Sub O7_SignInClosesTheDialogOrShowsTheRefusal()
+        Using web As New WebStandIn()
+            Start()
+            form.loginURL = web.Url & "prod/login"
+            Dim refusal As String = Nothing
+            app.Answer(Of LoginDlg)(Sub(dlg)
+                                        dlg.emailBox.Text = "ann@example.org"
+                                        dlg.LoginBtn.PerformClick()
+                                        refusal = dlg.ProgressLabel.Text
+                                        dlg.passBox.Text = "secret"
+                                        dlg.LoginBtn.PerformClick()
+                                    End Sub)
+            form.BeginInvoke(New Action(AddressOf form.MaybeLogin))
+            Ui.WaitOnUi(form, Function() form.accessToken IsNot Nothing AndAlso Not Application.OpenForms.OfType(Of LoginDlg).Any(Function(d) d.Visible))
+            Assert.Contains("User name and password are both required.", refusal)
+            Assert.Equal("ann@example.org", form.accessUserName)
+            Assert.Equal(form.accessToken, Ui.OnUi(form, Function() form.TokenText.Text))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub O8_GetCoefsReadsTheSignedInUsersSets()
+        Using web As New WebStandIn()
+            Start()
+            form.loginURL = web.Url & "prod/login"
+            form.coefListURL1 = web.Url & "prod/users/"
+            Assert.Equal("Success", Ui.OnUi(form, Function() form.GetAuthToken("ann@example.org", "secret")))
+            form.mySN = "20231187"
+            Assert.Equal("Success", Ui.OnUi(form, Function() form.GetCoefs()))
+            Assert.Contains("Turbidity#High Range", Ui.OnUi(form, Function() form.Response.Text))
+            Assert.Equal("GET /prod/users/" & form.accessUID & "/serialNumbers/20231187/globalCoefficients", web.Received().Last())
+        End Using
+    End Sub
 End Class

@@ -467,7 +467,7 @@ Public Class Form1
     ''' </summary>
     Function GetAuthToken(user As String, pass As String) As String
         ' Create a new web request using the login URL
-        Dim request As HttpWebRequest = WebRequest.Create("https://api.example/test/login")
+        Dim request As HttpWebRequest = WebRequest.Create(loginURL)
         ' Build basic login data.
         Dim sq As String = Chr(34)
         Dim loginData As String = "{ " + sq + "username" + sq + " : " + sq + user + sq + ", " + sq + "password" + sq + " : " + sq + pass + sq + " }"
@@ -615,7 +615,7 @@ Public Class Form1
         myLicence = LicenceEdit.Text
 
 
-        Dim serviceurl As String = "https://www.vendor.example/dashboard/selratec_url/get_records/index/"
+        Dim serviceurl As String = My.Settings.RecordsURL
 
         Dim scrambledSN As String = Crypto.AES_Encrypt(mySN, myKey, myIV)
         Dim scrambledLicence As String = Crypto.AES_Encrypt(myLicence, myKey, myIV)

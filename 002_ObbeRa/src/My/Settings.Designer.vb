@@ -55,6 +55,15 @@ Namespace My
                 Me("LastKey") = value
             End Set
         End Property
+        
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("https://www.vendor.example/dashboard/selratec_url/get_records/index/")>  _
+        Public ReadOnly Property RecordsURL() As String
+            Get
+                Return CType(Me("RecordsURL"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
