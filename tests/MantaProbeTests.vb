@@ -291,14 +291,20 @@ Partial Public Class MantaTests
         Assert.DoesNotContain("TempF", probe.Ask("p -l"))
     End Sub
 
-    <Fact>
-    Public Sub M26_BluetoothLinkRunsTheProgram()
+    ''' <summary>Starts the program with the probe reached over Bluetooth, and lists the devices.</summary>
+    Function ListBluetooth() As DiscoveryForm
         probe = New ProbeStandIn(withSerial:=False)
         Environment.SetEnvironmentVariable("SELRATEC_BT_PORT", probe.Port.ToString)
         Start(Settings(1, snapshotPath))
         Ui.OnUi(main, Sub() main.Button1.PerformClick())
         Dim discovery = Shown(Of DiscoveryForm)()
         Ui.WaitOnUi(discovery, Function() discovery.ComboBoxDevices.Items.Count = 2 AndAlso discovery.Button1.Enabled)
+        Return discovery
+    End Function
+
+    <Fact>
+    Public Sub M26_BluetoothLinkRunsTheProgram()
+        Dim discovery = ListBluetooth()
         Ui.OnUi(discovery, Sub()
                                discovery.ComboBoxDevices.SelectedIndex = 1
                                discovery.Button2.PerformClick()
@@ -313,6 +319,19 @@ Partial Public Class MantaTests
         probe.WaitForCommand("wipe")
         Ui.OnUi(discovery, Sub() discovery.Button2.PerformClick())
         Ui.WaitOnUi(main, Function() main.usingBT = 0 AndAlso main.ToolStripStatusLabel1.Text = "Selratec Not Connected")
+    End Sub
+
+    <Fact>
+    Public Sub M26_ConnectWithNoDeviceChosenShowsABoxThatOKCloses()
+        Dim discovery = ListBluetooth()
+        Ui.OnUi(discovery, Sub()
+                               discovery.ComboBoxDevices.SelectedIndex = -1
+                               discovery.Button2.PerformClick()
+                           End Sub)
+        Dim box = Shown(Of CustomMessageBox)()
+        Assert.Equal("No Device selected.", Ui.OnUi(box, Function() box.Line1))
+        Ui.OnUi(box, Sub() box.AcceptButton.PerformClick())
+        Ui.WaitFor(Function() box.IsDisposed)
     End Sub
 
     <Fact>

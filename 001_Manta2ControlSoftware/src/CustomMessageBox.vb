@@ -11,15 +11,17 @@ Public Class CustomMessageBox
     Public HelpText As String = ""
     Private ReadOnly label1Box As Label
     Private ReadOnly label2Box As Label
-    Private WithEvents HelpButton1 As Button
+    Private WithEvents HelpButton1, OKButton1, CancelButton1 As Button
     Private WithEvents closeTimer As New Timer With {.Interval = 2500}
 
     Public Sub New()
         SetUpDialog(Me, "Selratec", 360, 120)
         label1Box = Place(Me, New Label, 12, 12, 336, 20)
         label2Box = Place(Me, New Label, 12, 36, 336, 20)
-        AcceptButton = PlaceButton(Me, "OK", DialogResult.OK, 62, 80)
-        CancelButton = PlaceButton(Me, "Cancel", DialogResult.Cancel, 162, 80)
+        OKButton1 = PlaceButton(Me, "OK", DialogResult.OK, 62, 80)
+        CancelButton1 = PlaceButton(Me, "Cancel", DialogResult.Cancel, 162, 80)
+        AcceptButton = OKButton1
+        CancelButton = CancelButton1
         HelpButton1 = Place(Me, New Button, 262, 80, 60, 28, "Help")
     End Sub
 
@@ -51,6 +53,11 @@ Public Class CustomMessageBox
         closeTimer.Stop()
         DialogResult = DialogResult.OK
         Close()
+    End Sub
+
+    ''' <summary>A box opened with Show is closed here; ShowDialog closes on the button's DialogResult.</summary>
+    Private Sub Buttons_Click(ByVal sender As Object, ByVal e As EventArgs) Handles OKButton1.Click, CancelButton1.Click
+        If Not Modal Then Close()
     End Sub
 
     Private Sub HelpButton1_Click(ByVal sender As Object, ByVal e As EventArgs) Handles HelpButton1.Click
