@@ -114,7 +114,8 @@ Partial Public Class MantaTests
 
     <Fact>
     Public Sub M23_ControlInterfaceStartsPCIAndCloses()
-        Start(Settings(1, Path.Combine(work, "snap.csv")))
+        ' Connected first: the control program leaves the probe's line in its GUI mode.
+        StartConnected()
         Dim before = PciProcesses()
         Ui.OnUi(main, Sub() main.ObbeRaToolStripMenuItem.PerformClick())
         Ui.WaitFor(Function() main.IsDisposed)
@@ -124,6 +125,18 @@ Partial Public Class MantaTests
                        Return started IsNot Nothing
                    End Function)
         started.Kill()
+        app.Close(main)
+        ' O3 on the same line, in a PCI.exe run here so that its window can be used.
+        Dim pci As New Ui(Sub() ObbeRa.My.MyApplication.Main(New String() {}))
+        Dim form = pci.FormOf(Of ObbeRa.Form1)()
+        Try
+            Ui.WaitOnUi(form, Function() form.ComboBox1.Text = probe.SerialPath)
+            Ui.OnUi(form, Sub() form.Button1.PerformClick())
+            Ui.WaitOnUi(form, Function() form.SNEdit.Text = "20231187")
+        Finally
+            Ui.OnUi(form, Sub() form.mantaPort.Close())
+            pci.Close(form)
+        End Try
     End Sub
 
     Shared Function PciProcesses() As List(Of Process)

@@ -207,6 +207,7 @@ Public Class Session
                 pt = CInt(words(1))
                 Reply("")
             Case "exit"
+                gui = False
                 Reply("")
             Case "getfile"
                 If s.Files.ContainsKey(rest) Then Reply(String.Join(vbCrLf, s.Files(rest))) Else Reply("ERR: no file " & rest)
