@@ -26,7 +26,7 @@ Partial Public Class MantaTests
 
         ' Export to the saved folder: Yes; the save dialog keeps the file's name there.
         app.Reply = DialogResult.Yes
-        app.FileName = work & "\LOG002.log"
+        app.FileName = Path.Combine(work, "LOG002.log")
         ChooseAndClick(files, "LOG002.log", "Download")
         Ui.WaitFor(Function() app.Said("All Files Written"))
         Dim rows = probe.Ask("getfile LOG002.log").Split({vbCrLf}, StringSplitOptions.None)
@@ -34,6 +34,7 @@ Partial Public Class MantaTests
 
         ChooseAndClick(files, "LOG001.log", "Delete")
         Ui.WaitFor(Function() FileNames(files).SequenceEqual({"LOG002.log"}))
+        Ui.WaitOnUi(files, Function() files.Controls.OfType(Of Label).First().Text = "1 files on the Selratec")
         Assert.DoesNotContain("LOG001.log", probe.Ask("dir"))
     End Sub
 

@@ -54,6 +54,7 @@ Public Class FileForm
     End Sub
 
     Public Sub ReselectFiles()
+        SetFileLabel()
         For Each item As ListViewItem In ListView1.Items
             item.Selected = chosenNames.Contains(item.Text)
         Next

@@ -141,14 +141,10 @@ Partial Public Class Main
                                         receivingFiles = False
                                         Exit Sub
                                     End If
-                                    If SaveFileDialog1.FileName.LastIndexOf("\") <> -1 Then
-                                        savedFileName = SaveFileDialog1.FileName.Substring(SaveFileDialog1.FileName.LastIndexOf("\") + 1)
-                                    Else
-                                        savedFileName = SaveFileDialog1.FileName
-                                    End If
+                                    savedFileName = IO.Path.GetFileName(SaveFileDialog1.FileName)
                                     ' The chosen folder is stored so the next export dialog opens
                                     ' there.
-                                    savedSettings.exportFolderLocation = SaveFileDialog1.FileName.Substring(0, SaveFileDialog1.FileName.LastIndexOf("\"))
+                                    savedSettings.exportFolderLocation = IO.Path.GetDirectoryName(SaveFileDialog1.FileName)
                                 End If
                                 WriteFile(ReceivedString)
 
