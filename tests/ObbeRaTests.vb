@@ -104,6 +104,9 @@ Public Class ObbeRaTests
     Public Sub O5_TypeFillsTheSetsAndChoosingOneEnablesUpload()
         Start()
         Connect()
+        ' A download with no sets leaves the lists empty.
+        StoreSets()
+        Assert.Equal(0, Ui.OnUi(form, Function() form.CoefCatCombo.Items.Count))
         StoreSets("Turbidity#Standard:offset=0.15@12,slope=1.042@13", "Turbidity#High Range:offset=0.4@12", "Chlorophyll#Standard:gain=2.5@20")
         Ui.OnUi(form, Sub() form.CoefCatCombo.SelectedIndex = 0)
         Assert.Equal({"Standard", "High Range"}, Ui.OnUi(form, Function() form.CoefSubCatList.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray()))
@@ -162,6 +165,7 @@ Public Class ObbeRaTests
             Start()
             form.loginURL = web.Url & "prod/login"
             form.coefListURL1 = web.Url & "prod/users/"
+            Assert.Equal("Success", Ui.OnUi(form, Function() form.GetAuthToken("ann@example.org", "say ""when"" \ now")))
             Assert.Equal("Success", Ui.OnUi(form, Function() form.GetAuthToken("ann@example.org", "secret")))
             form.mySN = "20231187"
             Assert.Equal("Success", Ui.OnUi(form, Function() form.GetCoefs()))

@@ -218,10 +218,12 @@ Public Class Form1
                     Return "STOP"
                 End If
 
-                ' ReadExisting does not block, so ReadTimeout does not end this loop. It polls
+                ' ReadExisting does not block, so the loop keeps its own ReadTimeout. It polls
                 ' every millisecond until a ">" arrives (each reply ends in a prompt such as
-                ' "P3>") or the port throws.
+                ' "P3>"), the port throws, or a silent probe lets the time run out.
+                Dim deadline As Date = Now.AddMilliseconds(mantaPort.ReadTimeout)
                 While totalresults.IndexOf(">") < 0
+                    If Now > deadline Then Throw New TimeoutException()
                     Threading.Thread.Sleep(1)
                     totalresults = totalresults + mantaPort.ReadExisting()
                 End While
@@ -470,7 +472,7 @@ Public Class Form1
         Dim request As HttpWebRequest = WebRequest.Create(loginURL)
         ' Build basic login data.
         Dim sq As String = Chr(34)
-        Dim loginData As String = "{ " + sq + "username" + sq + " : " + sq + user + sq + ", " + sq + "password" + sq + " : " + sq + pass + sq + " }"
+        Dim loginData As String = New JObject(New JProperty("username", user), New JProperty("password", pass)).ToString(Formatting.None)
 
         ' Encode it as UTF8
         Dim byteArray As Byte() = Encoding.UTF8.GetBytes(loginData)
@@ -572,7 +574,7 @@ Public Class Form1
                     Dim coefName As String = coefproperty.Name
                 Next
 
-                Response.Text.Append("\n" + coefSet)
+                Response.AppendText(vbCrLf + coefSet)
             Next
         Catch ex As Exception
             Return myString
@@ -599,7 +601,7 @@ Public Class Form1
         Else
             MessageBox.Show("Succesfully updated algorithms")
             BuildCoefListUI()
-            CoefCatCombo.SelectedIndex = 0
+            If CoefCatCombo.Items.Count > 0 Then CoefCatCombo.SelectedIndex = 0
         End If
 
 
@@ -711,9 +713,9 @@ Public Class Form1
 
         ' Clean up
         CoefSubCatList.Items.Clear()
-        ' Requires at least one category; SelectedIndex = 0 on an empty combo throws. Setting it
-        ' raises SelectedIndexChanged, which fills the sub-category list.
-        CoefCatCombo.SelectedIndex = 0
+        ' With at least one category, selecting the first raises SelectedIndexChanged, which fills
+        ' the sub-category list.
+        If CoefCatCombo.Items.Count > 0 Then CoefCatCombo.SelectedIndex = 0
 
     End Sub
 
@@ -793,8 +795,8 @@ Public Class Form1
                     Exit For
                 End If
             Next
-            ' cf w stores the written values to flash, then exit leaves probe mode.
-            Query("cf w")
+            ' cf w stores the written values to flash, unless a write failed; exit leaves probe mode.
+            If Not errs Then Query("cf w")
             Query("exit")
         Catch ex As Exception
             errs = True
