@@ -114,10 +114,18 @@ Partial Public Class MantaTests
                                     End Sub)
         Ui.OnUi(main, Sub() main.TakeaSnapshot.PerformClick())
         Ui.WaitFor(Function() File.ReadAllLines(snapshotPath).Length = 3)
+        ' A cancelled annotation leaves its row whole, and the next row starts a line of its own.
+        app.Answer(Of AnnotateForm)(Sub(f) f.CancelButton.PerformClick())
+        Ui.OnUi(main, Sub() main.TakeaSnapshot.PerformClick())
+        Ui.WaitFor(Function() File.ReadAllText(snapshotPath).EndsWith(vbCrLf) AndAlso File.ReadAllLines(snapshotPath).Length = 4)
+        Ui.OnUi(main, Sub() main.TakeaSnapshotWithAnnotate.PerformClick())
+        Ui.WaitFor(Function() File.ReadAllLines(snapshotPath).Length = 5)
         Dim lines = File.ReadAllLines(snapshotPath)
         Assert.Equal("Date,Time,Temp C,pH,Turb NTU,Depth m,Annotation", lines(0))
         Assert.Matches("^\d\d/\d\d/\d\d,\d\d:\d\d:\d\d,[\d.]+,[\d.]+,[\d.]+,[\d.]+,,$", lines(1))
         Assert.EndsWith(",after rain,", lines(2))
+        Assert.Matches("^\d\d/\d\d/\d\d,\d\d:\d\d:\d\d,[\d.]+,[\d.]+,[\d.]+,[\d.]+,$", lines(3))
+        Assert.Matches("^\d\d/\d\d/\d\d,\d\d:\d\d:\d\d,[\d.]+,[\d.]+,[\d.]+,[\d.]+,,$", lines(4))
     End Sub
 
     <Fact>
@@ -130,6 +138,12 @@ Partial Public Class MantaTests
                             Assert.Equal({"Temp C", "pH", "Turb NTU", "Depth m"}, shownGraphs.Select(Function(g) g.sensorTitle).ToArray())
                             Assert.InRange(shownGraphs(0).dataSet(window.currentStart - 1), 15D, 21D)
                         End Sub)
+        ' Closing the window only hides it, and its graphs stay.
+        Ui.OnUi(window, Sub() window.Close())
+        Assert.False(Ui.OnUi(window, Function() window.IsDisposed OrElse window.Visible))
+        Click(main.GraphingToolStripMenuItem)
+        Assert.Same(window, Shown(Of Graphs)())
+        Assert.Equal(4, Ui.OnUi(window, Function() window.Controls.OfType(Of Graph).Count()))
     End Sub
 
     <Fact>
@@ -159,6 +173,20 @@ Partial Public Class MantaTests
         Click(main.LoggingIntervalToolStripMenuItem)
         probe.WaitForCommand("log -sec -i 30 -f RUN2.log")
         Ui.WaitOnUi(main, Function() main.ToolStripStatusLabel4.Text = "| Log Interval: 30 sec" AndAlso main.ToolStripStatusLabel5.Text = "| Log File: RUN2.log")
+        Ui.WaitOnUi(main, Function() main.commandsToExecute = "")
+        app.Answer(Of LoggingSetup)(Sub(f)
+                                        f.Controls.OfType(Of TextBox).ElementAt(1).Text = "90"
+                                        f.Controls.OfType(Of RadioButton).First(Function(r) r.Text = "minutes").Checked = True
+                                        f.AcceptButton.PerformClick()
+                                    End Sub)
+        Click(main.LoggingIntervalToolStripMenuItem)
+        probe.WaitForCommand("log -min -i 90 -f RUN2.log")
+        Ui.WaitOnUi(main, Function() main.commandsToExecute = "")
+        ' Main_Paint writes the status, when the window is painted again.
+        Assert.Equal("| Log Interval: 1 hr 30 min", OnMain(Function()
+                                                               main.Refresh()
+                                                               Return main.ToolStripStatusLabel4.Text
+                                                           End Function))
     End Sub
 
     <Fact>
@@ -198,6 +226,13 @@ Partial Public Class MantaTests
                                calibrate.OKButton.PerformClick()
                            End Sub)
         Ui.WaitOnUi(calibrate, Function() calibrate.Text1.Text.StartsWith("Wait for the reading") AndAlso calibrate.CurValText.Visible)
+        ' The first of a YES / NO choice sends its own caption.
+        Ui.OnUi(calibrate, Sub()
+                               calibrate.SetButtons("#OPTION 2 YES NO")
+                               calibrate.OKButton.PerformClick()
+                               calibrate.SetButtons("#OPTION 2 OK Quit")
+                           End Sub)
+        probe.WaitForCommand("YES")
         Ui.OnUi(calibrate, Sub() calibrate.OKButton.PerformClick())
         Ui.WaitFor(Function() Application.OpenForms.OfType(Of CustomMessageBox).Any(Function(b) b.Line1 = "Calibration Successful."))
         Assert.Contains(",Temp_C,25.00,", probe.Ask("getfile cal.log"))
@@ -305,9 +340,11 @@ Partial Public Class MantaTests
     <Fact>
     Public Sub M26_BluetoothLinkRunsTheProgram()
         Dim discovery = ListBluetooth()
+        ' The choice changes while the connect is pending; the link keeps the device it began with.
         Ui.OnUi(discovery, Sub()
                                discovery.ComboBoxDevices.SelectedIndex = 1
                                discovery.Button2.PerformClick()
+                               discovery.ComboBoxDevices.SelectedIndex = 0
                            End Sub)
         Ui.WaitOnUi(main, Function() main.mantaInitialized AndAlso main.commandsToExecute = "" AndAlso main.ListView2.Items.Count > 0, 60)
         ' Main_Paint writes the status, when the window is painted again.
@@ -319,6 +356,19 @@ Partial Public Class MantaTests
         probe.WaitForCommand("wipe")
         Ui.OnUi(discovery, Sub() discovery.Button2.PerformClick())
         Ui.WaitOnUi(main, Function() main.usingBT = 0 AndAlso main.ToolStripStatusLabel1.Text = "Selratec Not Connected")
+    End Sub
+
+    <Fact>
+    Public Sub M26_LinkClosedByTheProbeShowsDisconnected()
+        Dim discovery = ListBluetooth()
+        Ui.OnUi(discovery, Sub()
+                               discovery.ComboBoxDevices.SelectedIndex = 1
+                               discovery.Button2.PerformClick()
+                           End Sub)
+        Ui.WaitOnUi(main, Function() main.mantaInitialized AndAlso main.commandsToExecute = "", 60)
+        probe.Kill()
+        Ui.WaitOnUi(main, Function() main.usingBT = 0 AndAlso main.ToolStripStatusLabel1.Text = "Selratec Not Connected")
+        Assert.Equal("Connect", Ui.OnUi(discovery, Function() discovery.Button2.Text))
     End Sub
 
     <Fact>

@@ -36,7 +36,10 @@ Public Class Ui
 
     Private Sub AnswerDialogs(state As Object)
         Try
-            For Each f As Form In Application.OpenForms.Cast(Of Form).ToList()
+            Dim open = Application.OpenForms.Cast(Of Form).ToList()
+            ' Mono leaves a hidden form out of OpenForms; shown again, it is answered again.
+            answered.RemoveWhere(Function(f) Not open.Contains(f))
+            For Each f As Form In open
                 If answered.Contains(f) AndAlso Not f.Visible Then answered.Remove(f)
                 If Not f.IsHandleCreated OrElse answered.Contains(f) Then Continue For
                 Dim name As String = f.GetType().Name

@@ -240,13 +240,13 @@ Public Class CalibrateSubForm
                         i += 1
                     ElseIf graphPoints(i) < -1000000000 Then
                         If i = 0 Then
-                            taller = -1000000000 - 2
-                            shorter = -1000000000 + 2
+                            taller = -1000000000 + 2
+                            shorter = -1000000000 - 2
                         Else
                             If graphPoints(i) > taller - yGap Then
-                                taller = -1000000000 - 2
+                                taller = -1000000000 + 2
                             ElseIf graphPoints(i) < shorter + yGap Then
-                                shorter = -1000000000 + 2
+                                shorter = -1000000000 - 2
                             End If
                         End If
                         i += 1
@@ -267,11 +267,10 @@ Public Class CalibrateSubForm
 
                 LabelTop.Text = taller.ToString
                 ' Middle labels are successive midpoints, parsed back from label text. Example:
-                ' taller 10, shorter 1 gives equator 5.5, which CInt rounds to 6, so Cancer is 8
-                ' and Capricorn 3.5.
+                ' taller 10, shorter 1 gives equator 5.5, Cancer 7.75 and Capricorn 3.25.
                 LabelEquator.Text = ((shorter + CInt(taller)) * 0.5).ToString
-                LabelCancer.Text = ((CInt(LabelEquator.Text) + taller) * 0.5).ToString
-                LabelCapricorn.Text = ((shorter + CInt(LabelEquator.Text)) * 0.5).ToString
+                LabelCancer.Text = ((CDbl(LabelEquator.Text) + taller) * 0.5).ToString
+                LabelCapricorn.Text = ((shorter + CDbl(LabelEquator.Text)) * 0.5).ToString
                 LabelBottom.Text = shorter.ToString
 
                 Dim redZone As Boolean = False
@@ -296,7 +295,7 @@ Public Class CalibrateSubForm
                         End If
                     Else
                         If shorter > 0 Then
-                            zoomYBottom = (graphPoints(i) / (taller + shorter))
+                            zoomYBottom = (graphPoints(i) - shorter) / (taller - shorter)
                         Else
                             ' Linear map between shorter and taller, measured up from
                             ' graphBottomLoc. Example: shorter -2, taller 2, reading 0 gives 0.5 *
@@ -326,6 +325,7 @@ Public Class CalibrateSubForm
 
                     i -= 1
                 Loop
+                graphBox.Dispose()
 
                 ' Show the newest reading cut, not rounded, to two decimals. Example: "7.12345"
                 ' becomes "7.12". Without a "." the text is left as is.
@@ -503,7 +503,7 @@ Public Class CalibrateSubForm
             Me.DialogResult = Windows.Forms.DialogResult.Cancel
             graphPoints.Clear()
             Me.Close()
-        ElseIf QuitButton.Text.StartsWith("NO") Then
+        ElseIf OKButton.Text.StartsWith("NO") Then
             Main.SendSerialData("CAL")
         Else
             Main.SendSerialData(OKButton.Text)

@@ -134,6 +134,7 @@ Partial Public Class DiscoveryForm
         Dim devices() As BluetoothDeviceInfo
         ' Blocks this pool thread for the whole inquiry, and returns at most 255 devices.
         devices = cli.DiscoverDevices(255, flags.m_authenticated, flags.m_remembered, flags.m_unknown, flags.m_discoOnly)
+        cli.Close()
 
         'And update the display (and other state) on the UI thread.
         SyncLock m_lock
@@ -551,11 +552,11 @@ Partial Public Class DiscoveryForm
         tabName(getSelDevice()).m_wtr = New StreamWriter(tabName(getSelDevice()).m_strm, _
                                                tabName(getSelDevice()).m_encoding)
         labelState.Text = "Connected"
-        Main.BluetoothConnected(True, ComboBoxDevices.Text)
+        Main.BluetoothConnected(True, tabName(getSelDevice()).name)
 
-        ' The reader finds its slot by this name through getSelDevice(btname). It matches only
-        ' while the combo text still equals the name stored in the slot when the connect began.
-        ThreadPool.QueueUserWorkItem(AddressOf receiveThreadFn, ComboBoxDevices.Text)
+        ' The reader finds its slot by the name stored in the slot when the connect began, even
+        ' if the combo's choice has changed since.
+        ThreadPool.QueueUserWorkItem(AddressOf receiveThreadFn, tabName(getSelDevice()).name)
 
     End Sub
 
@@ -571,6 +572,7 @@ Partial Public Class DiscoveryForm
             Return ' EARLY EXIT
         End If
         Dim rdr As New StreamReader(tabName(getSelDevice(btname)).m_strm, tabName(getSelDevice(btname)).m_encoding)
+        Dim cli As BluetoothClient = tabName(getSelDevice(btname)).m_cli
 
         ' Each Read returns at most 100 chars, and each chunk is passed on alone. For example, 250
         ' received chars arrive as at least three chunks (100, 100, 50), so one line can be split
@@ -581,8 +583,9 @@ Partial Public Class DiscoveryForm
                 Dim amountRead As Integer = rdr.Read(buffer, 0, buffer.Length)
                 ' Zero means the remote end closed the stream.
                 If amountRead = 0 Then
-                    ' This Return still runs the Finally below, so the slot is reset a second
-                    ' time.
+                    ' Main hears of a link that the remote end closed as of a Disconnect click.
+                    If Not tabName(getSelDevice(btname)).m_disconnecting Then Me.BeginInvoke(New EventHandler(AddressOf Button2_Click), Me, EventArgs.Empty)
+                    ' The Finally below then finds a new client in the slot and leaves it.
                     newBluetoothClient(btname)
                     Return 'EARLY EXIT!
                 Else
@@ -594,6 +597,7 @@ Partial Public Class DiscoveryForm
             ' newBluetoothClient sets m_disconnecting before it closes the writer. The read errors
             ' caused by a local disconnect are therefore not reported.
             If Not tabName(getSelDevice()).m_disconnecting Then
+                Me.BeginInvoke(New EventHandler(AddressOf Button2_Click), Me, EventArgs.Empty)
                 Dim se As SocketException = TryCast(ex.InnerException, SocketException)
                 If se IsNot Nothing Then
                     Dim code As SocketError = se.SocketErrorCode
@@ -607,7 +611,9 @@ Partial Public Class DiscoveryForm
                 receiveAppend("!! ObjectDisposedException: " & ex.Message, btname)
             End If
         Finally
-            newBluetoothClient() 'to reset to allow reconnect
+            ' Only the reader's own client is reset; a disconnect or a new connect has already
+            ' put another in the slot.
+            If tabName(getSelDevice()).m_cli Is cli Then newBluetoothClient() 'to reset to allow reconnect
         End Try
 
     End Sub

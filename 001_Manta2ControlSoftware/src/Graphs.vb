@@ -56,6 +56,7 @@ Public Class Graphs
             currentStart = 0
             For i As Integer = 0 To GraphArray.Length - 1
                 Me.Controls.Remove(GraphArray(i))
+                GraphArray(i)?.Dispose()
                 GraphArray(i) = Nothing
             Next
         Catch ex As Exception
@@ -79,6 +80,8 @@ Public Class Graphs
     End Sub
 
     Private Sub Graphs_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+        ' A user's close only hides the window, so its graphs stay set up.
+        e.Cancel = e.CloseReason = CloseReason.UserClosing
         Me.Hide()
     End Sub
 
@@ -126,7 +129,7 @@ Public Class Graphs
             Dim column As Integer = 0
             If GraphArray(0) Is Nothing = True Then
                 For i As Integer = 0 To VScrollBar1.Maximum
-                    GraphArray(i).Hide()
+                    GraphArray(i)?.Hide()
                 Next
             ElseIf (GraphArray(0).Width * (VScrollBar1.Maximum + 20)) > Me.Width Then
                 ' In row mode, graphs before the scroll value are hidden, and the rest flow from

@@ -87,7 +87,7 @@ Partial Public Class Main
 					ToolStripStatusLabel4.Text &= li.ToString & " sec"     'Seconds
 				Else
 					If li >= 60 Then
-						ToolStripStatusLabel4.Text &= Convert.ToUInt16(li / 60).ToString & " hr "  'Hours
+						ToolStripStatusLabel4.Text &= (li \ 60).ToString & " hr "  'Hours
 					End If
 					ToolStripStatusLabel4.Text &= (li Mod 60).ToString & " min"
 				End If
@@ -194,6 +194,7 @@ Partial Public Class Main
 						keepAliveTimer.Enabled = False
 						SendSerialData("scr")
 						commandsToExecute = ""
+						Exit Sub
 					Else
 						debugStep = 0
 						SendSerialData("exit")
@@ -285,12 +286,15 @@ Partial Public Class Main
 					PortsFound = String.Concat(PortsFound, oRegKey.GetValue(PortFound), ",")
 				End If
 			Next PortFound
+			oRegKey.Close()
 			If PortsFound.Length > 0 Then
 				PortsFound = PortsFound.Trim(",")
 				PortsString = Split(PortsFound, ",", -1, CompareMethod.Binary)
 
 				If DebugCOM Then MessageBox.Show("Trying ports")
 
+				' A port opened on an earlier tick that has not answered yet is closed first.
+				If mantaPort.IsOpen Then mantaPort.Close()
 				mantaPort = New IO.Ports.SerialPort
 
 				' Advances to the port after currentPort. If currentPort is the last one it stays
@@ -503,10 +507,14 @@ Partial Public Class Main
 			End If
 
 		Catch ex As TimeoutException
+			' The same port is closed and opened again, so it keeps its settings.
 			If mantaPort.IsOpen Then
-				mantaPort.Dispose()
-				mantaPort = New SerialPort
-				mantaPort.Open()
+				Try
+					mantaPort.Close()
+					mantaPort.Open()
+				Catch openEx As Exception
+					HandleError(Name, openEx, TRACEONLY)
+				End Try
 			End If
 
 		Catch ex As Exception

@@ -139,6 +139,7 @@ Partial Public Class Main
                                     If (SaveFileDialog1.ShowDialog() = Windows.Forms.DialogResult.Cancel) Then
                                         stringOfFilesToGet = ""
                                         receivingFiles = False
+                                        ReceivedString = ""
                                         Exit Sub
                                     End If
                                     savedFileName = IO.Path.GetFileName(SaveFileDialog1.FileName)
@@ -190,8 +191,8 @@ Partial Public Class Main
                                 Dim fileExists As Boolean = True
                                 Dim snapshotFileName As String
                                 Dim stringList As String()
-                                ' Cleared first, so a request produces at most one snapshot even
-                                ' when the file cannot be opened.
+                                ' Cleared first, so a request produces at most one snapshot; OK in
+                                ' the box below asks for it again when the file cannot be opened.
                                 commandsToExecute = ""
                                 snapshotFileName = savedSettings.SnapshotFileLocation
                                 ' With no snapshot location set, nothing is written and
@@ -223,6 +224,8 @@ Partial Public Class Main
                                             CustomMessageBox.autoClose = False
                                             If CustomMessageBox.ShowDialog = Windows.Forms.DialogResult.Cancel Then
                                                 commandsToExecute = ""
+                                            Else
+                                                commandsToExecute = "snapshot"
                                             End If
                                             Exit Sub
                                         End Try
@@ -268,6 +271,8 @@ Partial Public Class Main
                                             If AnnotateForm.ShowDialog() = System.Windows.Forms.DialogResult.Cancel Then
                                                 ReceivedString = ""
                                                 commandsToExecute = ""
+                                                ' The row already written is ended, without an annotation.
+                                                myWriter.Write(ControlChars.CrLf)
                                                 myWriter.Flush()
                                                 myWriter.Close()
                                                 Exit Sub
@@ -315,6 +320,8 @@ Partial Public Class Main
                         Catch ex As Exception
                             HandleError(ex.Message, ex, TRACEONLY)
                             truncString = ""
+                            ' A snapshot file opened above is not left open.
+                            myWriter?.Close()
                         End Try
 
                     End If
@@ -520,7 +527,8 @@ Partial Public Class Main
                             End If
 
                         End If
-                        If captureIsOn Then
+                        ' A line whose branch above discarded the buffer is not captured.
+                        If captureIsOn AndAlso indexOfNewline <= ReceivedString.Length Then
                             ' The raw line, markers included, is captured with CrLf.
                             WriteToCaptureFile(ReceivedString.Substring(0, indexOfNewline) + vbCrLf)
                         End If
@@ -535,8 +543,9 @@ Partial Public Class Main
                 If (indexOfNewline <= ReceivedString.Length And ReceivedString.Length) Then
                     ' Drops the handled line and one terminator character. For example, "abc" + Cr
                     ' + "def" with index 3 removes four characters and leaves "def". An Lf after
-                    ' the Cr stays and is trimmed off the next line by the Trim on truncString.
-                    ReceivedString = ReceivedString.Remove(0, indexOfNewline + 1)
+                    ' the Cr stays and is trimmed off the next line by the Trim on truncString. A
+                    ' lone prompt with nothing after it is removed whole.
+                    ReceivedString = ReceivedString.Remove(0, Math.Min(indexOfNewline + 1, ReceivedString.Length))
                 End If
                 If ReceivedString.Length > 0 Then
                     ' Only searched again while text remains. With no Cr the index becomes -1 and

@@ -125,11 +125,12 @@ Partial Public Class Main
                                 ' The order of the tests matters. Anything below 2.2 marks the
                                 ' circulator status as absent and skips the compatibility warning,
                                 ' which only covers 2.2 up to below 6.
-                                If Convert.ToDecimal(tempVerNum) > 6.95 Then
+                                ' The probe writes the version with a dot, whatever the PC's culture.
+                                If Convert.ToDecimal(tempVerNum, Globalization.CultureInfo.InvariantCulture) > 6.95 Then
                                     canLogInSeconds = True
-                                ElseIf Convert.ToDecimal(tempVerNum) < 2.2 Then
+                                ElseIf Convert.ToDecimal(tempVerNum, Globalization.CultureInfo.InvariantCulture) < 2.2 Then
                                     circStatusIsPresent = False
-                                ElseIf Convert.ToDecimal(tempVerNum) < 6 Then
+                                ElseIf Convert.ToDecimal(tempVerNum, Globalization.CultureInfo.InvariantCulture) < 6 Then
                                     With CustomMessageBox
                                         .Line1 = "Software not fully compatible - "
                                         .Line2 = "Calibration not supported in this version."
@@ -340,6 +341,8 @@ Partial Public Class Main
 
                     Catch ex As Exception
                         HandleError("dir", ex, TRACEONLY)
+                        ' The listing is rebuilt when the resent "dir" brings the same text.
+                        lastdir = ""
                     End Try
 
                 ElseIf lastcommand = "si" Then
@@ -673,11 +676,11 @@ Partial Public Class Main
                         ReceivedString = ""
                     ElseIf Not ReceivedString.IndexOf("ERR") = -1 Then
                         HandleError("File Manager", New Exception("failed: " & ReceivedString), SHOWMSG)
-                        ' On "ERR" the queue becomes just "dir", which is sent at once. The pop
-                        ' below then empties the queue, so the send at the end does not issue
-                        ' "dir" a second time.
+                        ' On "ERR" the queue becomes just "dir", which is sent at once and stays
+                        ' queued until its reply rebuilds the file list.
                         commandsToExecute = "dir"
                         SendSerialData(commandsToExecute)
+                        Exit Sub
                     Else
                         ReceivedString = ""
                     End If

@@ -122,8 +122,15 @@ Partial Public Class Main
 
             End If
         Catch ex As Exception
-            HandleError(ex.Message, ex, TRACEONLY)
+            ' The user is told, and the download ends as when its queue runs out.
+            HandleError(ex.Message, ex, SHOWMSG)
             fileStr = ""
+            stringOfFilesToGet = ""
+            receivingFiles = False
+            If Not fileFormShowing Then
+                commandsToExecute = "scroll -on"
+                SendSerialData(commandsToExecute)
+            End If
         End Try
     End Sub
 
@@ -371,7 +378,9 @@ Partial Public Class Main
                         tempString += regKeyPartner.GetValue(vn) + ","
                     End If
                 Next
+                regKeyPartner.Close()
             Next
+            regKey.Close()
             ' The list keeps a trailing comma.
             MessageBox.Show("Found " + tempString)
         Catch ex As Exception

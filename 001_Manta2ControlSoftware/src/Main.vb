@@ -333,10 +333,10 @@ Partial Public Class Main
 
     Private Sub CustomToolStripMenuItem1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         If ProceedWithLoggingChange() Then
-            Dim nowTime As DateTime = DateTime.Parse(1)
+            Dim nowTime As DateTime = DateTime.Today.AddMinutes(1)
             If GetTimeFromDialog(nowTime, "Set Logging Interval") Then
-                ' Only the minute part of the picked time is passed on, and its hour is dropped.
-                CheckInterval(nowTime.Minute.ToString)
+                ' The picked hours and minutes go on as a custom interval in minutes.
+                CheckInterval("Custom " & (nowTime.Hour * 60 + nowTime.Minute).ToString)
             End If
         End If
     End Sub

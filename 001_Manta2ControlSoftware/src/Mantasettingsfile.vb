@@ -136,8 +136,11 @@ Public Class MantaSettingsFile
                 XMLreader = XmlReader.Create(SettingsFile, settings)
                 ' This only checks that the root element matches mantaSettings. A matching root
                 ' with bad content is caught at Deserialize instead.
-                CanDeSerialize = x.CanDeserialize(XMLreader)
-                XMLreader.Close()
+                Try
+                    CanDeSerialize = x.CanDeserialize(XMLreader)
+                Finally
+                    XMLreader.Close()
+                End Try
             Else
                 fs.Close()
                 CanDeSerialize = False
@@ -173,6 +176,7 @@ Public Class MantaSettingsFile
             Main.myListener.WriteLine(Me.Port)
             Main.myListener.IndentLevel -= 1
             Main.HandleError(tempstring, ex, Main.LOGASEXC)
+            LoadDefaults()
         End Try
     End Sub
 

@@ -66,7 +66,7 @@ Public Class NewMantaLog
             ' An empty name does nothing and the dialog stays open.
             If Not String.IsNullOrEmpty(TextBox1.Text) Then
                 'filenames cannot be: cal.log
-                If TextBox1.Text.IndexOf("cal.log", 0, StringComparison.CurrentCultureIgnoreCase) <> -1 Then
+                If String.Equals(TextBox1.Text, "cal.log", StringComparison.CurrentCultureIgnoreCase) Then
                     MessageBox.Show("This filename is reserved.")
                     Exit Sub
                 End If
