@@ -10,9 +10,9 @@ Partial Public Class MantaTests
     End Property
 
     ''' <summary>Starts the probe and the program, and waits until the program is connected.</summary>
-    Sub StartConnected()
+    Sub StartConnected(Optional culture As String = "")
         probe = New ProbeStandIn()
-        Start(Settings(1, snapshotPath, probe.SerialPath))
+        Start(Settings(1, snapshotPath, probe.SerialPath), culture)
         Ui.WaitOnUi(main, Function() main.mantaInitialized AndAlso main.commandsToExecute = "" AndAlso main.ListView2.Items.Count > 0, 60)
     End Sub
 
@@ -130,7 +130,8 @@ Partial Public Class MantaTests
 
     <Fact>
     Public Sub M12_GraphsShowOneGraphPerParameter()
-        StartConnected()
+        ' The probe's dotted numbers are read the same where a comma is the decimal separator.
+        StartConnected("de-DE")
         Click(main.GraphingToolStripMenuItem)
         Dim window = Shown(Of Graphs)()
         Ui.OnUi(window, Sub()

@@ -16,7 +16,7 @@ Partial Public Class MantaTests
     End Sub
 
     ''' <summary>Starts the control program as its users do, with these settings (none: absent).</summary>
-    Sub Start(Optional settingsXml As String = Nothing)
+    Sub Start(Optional settingsXml As String = Nothing, Optional culture As String = "")
         If settingsXml Is Nothing Then
             File.Delete(SettingsPath)
         Else
@@ -24,7 +24,10 @@ Partial Public Class MantaTests
         End If
         ' Users start it from its folder, where PCI.exe stands beside it.
         Directory.SetCurrentDirectory(AppDomain.CurrentDomain.BaseDirectory)
-        app = New Ui(Sub() Manta2_Control_Software.My.MyApplication.Main(New String() {}))
+        app = New Ui(Sub()
+                         If culture <> "" Then Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo(culture)
+                         Manta2_Control_Software.My.MyApplication.Main(New String() {})
+                     End Sub)
         main = app.FormOf(Of Main)()
         Ui.WaitOnUi(main, Function() main.Visible)
     End Sub

@@ -16,14 +16,14 @@ Public Class Graphs
 
             ' The scale text is tried three ways. For "12.5 mV", the full text and "12.5 m" (last
             ' character dropped) fail, and the first four characters "12.5" parse. If all three
-            ' fail, the scale falls back to 2. Parsing follows the current culture.
+            ' fail, the scale falls back to 2. The probe writes it with a dot, whatever the culture.
             Try
-                GraphArray(index).scalingFactor = Convert.ToDecimal(scale)
+                GraphArray(index).scalingFactor = Convert.ToDecimal(scale, Globalization.CultureInfo.InvariantCulture)
             Catch ex As Exception
                 Try
                     If scale.Length > 0 Then
                         scale = scale.Substring(0, scale.Length - 1)
-                        GraphArray(index).scalingFactor = Convert.ToDecimal(scale)
+                        GraphArray(index).scalingFactor = Convert.ToDecimal(scale, Globalization.CultureInfo.InvariantCulture)
                     Else
                         Main.HandleError(nameString, ex, Main.LOGASEXC)
                     End If
@@ -34,7 +34,7 @@ Public Class Graphs
                             ' Text shorter than four characters makes Substring throw, which also
                             ' leads to the default of 2.
                             scale = scale.Substring(0, 4)
-                            GraphArray(index).scalingFactor = Convert.ToDecimal(scale)
+                            GraphArray(index).scalingFactor = Convert.ToDecimal(scale, Globalization.CultureInfo.InvariantCulture)
                         Else
                             Main.HandleError(nameString, ex2, Main.LOGASEXC)
                         End If

@@ -373,12 +373,13 @@ Partial Public Class Main
                                         Try
                                             ' The value column is index 3 when the circulator
                                             ' status field is present, otherwise 2.
-                                            CalibrateSubForm.AddValueToGraph(System.Convert.ToSingle(splitList(3)))
+                                            CalibrateSubForm.AddValueToGraph(System.Convert.ToSingle(splitList(3), Globalization.CultureInfo.InvariantCulture))
                                         Catch
                                             Try
-                                                ' Convert.ToSingle uses the current culture. When
-                                                ' the dot-decimal form fails, the comma form is
-                                                ' tried, and commaForDecimal records that it worked.
+                                                ' The dot-decimal form is read whatever the culture.
+                                                ' When it fails, the comma form is tried in the
+                                                ' current culture, and commaForDecimal records that
+                                                ' it worked.
                                                 CalibrateSubForm.AddValueToGraph(System.Convert.ToSingle(splitList(3).Replace(".", ",")))
                                                 commaForDecimal = True
                                             Catch ex As Exception
@@ -388,7 +389,7 @@ Partial Public Class Main
                                         End Try
                                     Else
                                         Try
-                                            CalibrateSubForm.AddValueToGraph(System.Convert.ToSingle(splitList(2)))
+                                            CalibrateSubForm.AddValueToGraph(System.Convert.ToSingle(splitList(2), Globalization.CultureInfo.InvariantCulture))
                                         Catch
                                             Try
                                                 CalibrateSubForm.AddValueToGraph(System.Convert.ToSingle(splitList(2).Replace(".", ",")))
@@ -496,10 +497,10 @@ Partial Public Class Main
                                 For i As Integer = 0 To numberOfSensorParams
                                     Try
                                         If (truncString.IndexOf(DATADELIMITER) <> -1) Then
-                                            Graphs.GraphArray(i).dataSet(Graphs.currentStart) = System.Convert.ToDecimal(truncString.Substring(0, (truncString.IndexOf(DATADELIMITER))))
+                                            Graphs.GraphArray(i).dataSet(Graphs.currentStart) = System.Convert.ToDecimal(truncString.Substring(0, (truncString.IndexOf(DATADELIMITER))), Globalization.CultureInfo.InvariantCulture)
                                             truncString = truncString.Substring(truncString.IndexOf(DATADELIMITER) + 1)
                                         Else
-                                            Graphs.GraphArray(i).dataSet(Graphs.currentStart) = System.Convert.ToDecimal(truncString)
+                                            Graphs.GraphArray(i).dataSet(Graphs.currentStart) = System.Convert.ToDecimal(truncString, Globalization.CultureInfo.InvariantCulture)
                                             truncString = ""
                                             Exit For
                                         End If
