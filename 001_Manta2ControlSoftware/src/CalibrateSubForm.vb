@@ -171,19 +171,18 @@ Public Class CalibrateSubForm
                 Dim i As Short = 0
                 Dim zoomYBottom As Double
 
-                ' graphTopLoc is used as the left x edge (40) and graphLeftLoc as the top y edge
-                ' (160). Example: Height 400 gives graphBottomLoc 359 and graphHeight 199.
-                Dim graphTopLoc As Short = 40
-                Dim graphLeftLoc As Short = 160
+                ' Example: Height 400 gives graphBottomLoc 359 and graphHeight 199.
+                Dim graphLeftLoc As Short = 40
+                Dim graphTopLoc As Short = 160
                 Dim graphBottomLoc As Short = Me.Height - 41
-                Dim graphHeight As Short = graphBottomLoc - graphLeftLoc
-                Dim graphWidth As Short = Me.Width - 30 - graphTopLoc
+                Dim graphHeight As Short = graphBottomLoc - graphTopLoc
+                Dim graphWidth As Short = Me.Width - 30 - graphLeftLoc
 
                 ' Five value labels start 10 px above the plot top and are spaced graphHeight / 4
                 ' apart. Example: a 199 px plot spaces them 49.75 px apart.
                 Dim labelLoc As Point
                 labelLoc.X = 0
-                labelLoc.Y = graphLeftLoc - 10
+                labelLoc.Y = graphTopLoc - 10
                 LabelTop.Location = labelLoc
                 labelLoc.Y = CType(labelLoc.Y + (graphHeight / 4), Integer)
                 LabelCancer.Location = labelLoc
@@ -195,17 +194,17 @@ Public Class CalibrateSubForm
                 LabelBottom.Location = labelLoc
 
                 graphBox = Me.CreateGraphics
-                graphBox.FillRectangle(backGroundBrushColor, graphTopLoc, graphLeftLoc, graphWidth, graphHeight)
+                graphBox.FillRectangle(backGroundBrushColor, graphLeftLoc, graphTopLoc, graphWidth, graphHeight)
 
                 Dim yGap As Integer = 2
                 Dim x1, x2 As Decimal
                 Dim y1, y2 As Decimal
-                x1 = graphTopLoc
+                x1 = graphLeftLoc
                 x2 = x1 + graphWidth
                 ' Dashed lines at 25% and 75% of the plot height, solid line at the midpoint.
-                y1 = graphLeftLoc + (graphHeight - (graphHeight * 0.75))
-                Dim y3 As Integer = graphLeftLoc + (graphHeight - (graphHeight * 0.5))
-                y2 = graphLeftLoc + (graphHeight - (graphHeight * 0.25))
+                y1 = graphTopLoc + (graphHeight - (graphHeight * 0.75))
+                Dim y3 As Integer = graphTopLoc + (graphHeight - (graphHeight * 0.5))
+                y2 = graphTopLoc + (graphHeight - (graphHeight * 0.25))
                 penColorTropics.DashStyle = Drawing2D.DashStyle.Dash
 
                 graphBox.DrawLine(penColorTropics, x1, y1, x2, y1)
@@ -268,7 +267,7 @@ Public Class CalibrateSubForm
                 LabelTop.Text = taller.ToString
                 ' Middle labels are successive midpoints, parsed back from label text. Example:
                 ' taller 10, shorter 1 gives equator 5.5, Cancer 7.75 and Capricorn 3.25.
-                LabelEquator.Text = ((shorter + CInt(taller)) * 0.5).ToString
+                LabelEquator.Text = ((shorter + taller) * 0.5).ToString
                 LabelCancer.Text = ((CDbl(LabelEquator.Text) + taller) * 0.5).ToString
                 LabelCapricorn.Text = ((shorter + CDbl(LabelEquator.Text)) * 0.5).ToString
                 LabelBottom.Text = shorter.ToString
@@ -312,7 +311,7 @@ Public Class CalibrateSubForm
                         x1 = x2
                         x2 = x1 - (graphWidth / (NUMBEROFPOINTS - 1))
                     Else
-                        x2 = graphTopLoc + graphWidth
+                        x2 = graphLeftLoc + graphWidth
                     End If
 
                     If Not i = graphPoints.Count - 1 Then
@@ -339,8 +338,6 @@ Public Class CalibrateSubForm
                     End If
                 End If
 
-                i = 1
-                Dim ourFirst As Boolean = True
                 paintedYet = True
             End If
 
@@ -350,10 +347,10 @@ Public Class CalibrateSubForm
         End Try
     End Sub
 
-    Private Sub TextBox1_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles CalValText.KeyPress
+    Private Sub CalValText_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles CalValText.KeyPress
 
         ' Enter (CR or LF) in the value box acts as an OK click.
-        If e.KeyChar = Chr(10) Or e.KeyChar = Chr(13) Then
+        If e.KeyChar = ControlChars.Lf Or e.KeyChar = ControlChars.Cr Then
             OKButton_Click(sender, e)
         End If
 

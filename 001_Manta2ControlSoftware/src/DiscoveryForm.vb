@@ -96,7 +96,7 @@ Partial Public Class DiscoveryForm
         Loop
     End Function
 
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub DiscoveryForm_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         'Data initialization
         If Not Main.usingBT Then
             ' The placeholder list is shown first, and discovery runs on the thread pool so the
@@ -104,7 +104,7 @@ Partial Public Class DiscoveryForm
             SetDiscoveringState(Nothing)
             Dim empty(-1) As BluetoothDeviceInfo
             FillDevicesFill(empty)
-            Me.Form1Connect_Load(sender, e)
+            Me.DiscoveryFormConnect_Load(sender, e)
             Dim skipDiscover As Boolean = False
             labelState.Text = "Finding Devices, may take up to 10 seconds."
             ThreadPool.QueueUserWorkItem(AddressOf BackgroundDiscoverAndFill3, skipDiscover)
@@ -112,10 +112,10 @@ Partial Public Class DiscoveryForm
         End If
     End Sub
 
-    Private Sub Form1_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
+    Private Sub DiscoveryForm_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
     End Sub
 
-    Sub Form1Connect_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Sub DiscoveryFormConnect_Load(ByVal sender As Object, ByVal e As System.EventArgs)
         'Dev Initialized to unconnected
         labelState.Text = "Disconnected"
     End Sub
@@ -143,7 +143,7 @@ Partial Public Class DiscoveryForm
         End SyncLock
         Dim d As New EventHandler(AddressOf FillDevices)
         ' Posts FillDevices to the UI thread without waiting for it to run.
-        Me.BeginInvoke(CType(d, System.Delegate))
+        Me.BeginInvoke(d)
     End Sub
 
     Private Sub FillDevices(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -236,7 +236,7 @@ Partial Public Class DiscoveryForm
         SetDiscoveringState(Nothing)
         Dim empty(-1) As BluetoothDeviceInfo
         FillDevicesFill(empty)
-        Me.Form1Connect_Load(sender, e)
+        Me.DiscoveryFormConnect_Load(sender, e)
         Dim skipDiscover As Boolean = False
         labelState.Text = "Finding Devices, may take up to 10 seconds."
         ThreadPool.QueueUserWorkItem(AddressOf BackgroundDiscoverAndFill3, skipDiscover)
@@ -631,10 +631,8 @@ Partial Public Class DiscoveryForm
         If tabName(getSelDevice()).m_wtr Is Nothing OrElse tabName(getSelDevice()).m_wtr.BaseStream Is Nothing OrElse Not tabName(getSelDevice()).m_wtr.BaseStream.CanWrite Then
             MessageBox_Show(Me, "Not connected.")
         Else
-            Dim encoded As String = toWrite
-
             Try
-                tabName(getSelDevice()).m_wtr.Write(encoded)
+                tabName(getSelDevice()).m_wtr.Write(toWrite)
                 ' Flush pushes the StreamWriter's buffer out at once instead of waiting for it to
                 ' fill.
                 tabName(getSelDevice()).m_wtr.Flush()

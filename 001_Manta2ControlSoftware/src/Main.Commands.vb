@@ -37,14 +37,14 @@ Partial Public Class Main
                 ' responseCol is the first line of the reply, up to the first CR. With no CR it
                 ' stays empty and responseArray has a single empty element, so the length checks
                 ' in "dir", "p -l" and "log" fail and those commands are sent again.
-                If responseFromLastCommand.Length > 0 And responseFromLastCommand.IndexOf(Chr(13)) <> -1 Then
-                    responseCol = responseFromLastCommand.Substring(0, (responseFromLastCommand.IndexOf(Chr(13))))
+                If responseFromLastCommand.Length > 0 And responseFromLastCommand.IndexOf(ControlChars.Cr) <> -1 Then
+                    responseCol = responseFromLastCommand.Substring(0, (responseFromLastCommand.IndexOf(ControlChars.Cr)))
                 End If
 
                 Dim responseArray() As String = responseCol.Split(DATADELIMITER)
                 ' LF is removed only after the first line has been taken, so the later splits on
                 ' CR give lines without LF.
-                responseFromLastCommand = responseFromLastCommand.Replace(Chr(10), "")
+                responseFromLastCommand = responseFromLastCommand.Replace(ControlChars.Lf, "")
 
                 If lastcommand.IndexOf("circ") = 0 Then
                     Try
@@ -97,8 +97,7 @@ Partial Public Class Main
                         ReceivedString = ""
                         ' Takes exactly eight characters after "SN: ". If the reply is shorter,
                         ' Substring throws, the catch logs it and "sn" is sent again.
-                        Dim tempSerNum As Object = responseFromLastCommand.Substring(responseFromLastCommand.IndexOf("SN: ") + "SN: ".Length, 8)
-                        VersionForm.serialNumberString = CStr(tempSerNum)
+                        VersionForm.serialNumberString = responseFromLastCommand.Substring(responseFromLastCommand.IndexOf("SN: ") + "SN: ".Length, 8)
                         If commandsToExecute.IndexOf("|") <> -1 Then
                             commandsToExecute = commandsToExecute.Substring(commandsToExecute.IndexOf("|") + 1)
                         Else
@@ -116,21 +115,21 @@ Partial Public Class Main
                             ' number, and five are kept for display. For example, "V6.96" gives
                             ' 6.96, which is above 6.95, so logging in seconds is enabled. Fewer
                             ' than five characters after "V" throws and is only logged.
-                            Dim tempVerNum As Object = responseFromLastCommand.Substring(responseFromLastCommand.IndexOf("V") + "V".Length, 4)
-                            Dim tempVerStr As Object = responseFromLastCommand.Substring(responseFromLastCommand.IndexOf("V") + "V".Length, 5)
+                            Dim versionNumber As String = responseFromLastCommand.Substring(responseFromLastCommand.IndexOf("V") + "V".Length, 4)
+                            Dim versionText As String = responseFromLastCommand.Substring(responseFromLastCommand.IndexOf("V") + "V".Length, 5)
                             Try
                                 circStatusIsPresent = True
                                 canLogInSeconds = False
-                                VersionForm.versionString = CStr(tempVerStr)
+                                VersionForm.versionString = versionText
                                 ' The order of the tests matters. Anything below 2.2 marks the
                                 ' circulator status as absent and skips the compatibility warning,
                                 ' which only covers 2.2 up to below 6.
                                 ' The probe writes the version with a dot, whatever the PC's culture.
-                                If Convert.ToDecimal(tempVerNum, Globalization.CultureInfo.InvariantCulture) > 6.95 Then
+                                If Convert.ToDecimal(versionNumber, Globalization.CultureInfo.InvariantCulture) > 6.95 Then
                                     canLogInSeconds = True
-                                ElseIf Convert.ToDecimal(tempVerNum, Globalization.CultureInfo.InvariantCulture) < 2.2 Then
+                                ElseIf Convert.ToDecimal(versionNumber, Globalization.CultureInfo.InvariantCulture) < 2.2 Then
                                     circStatusIsPresent = False
-                                ElseIf Convert.ToDecimal(tempVerNum, Globalization.CultureInfo.InvariantCulture) < 6 Then
+                                ElseIf Convert.ToDecimal(versionNumber, Globalization.CultureInfo.InvariantCulture) < 6 Then
                                     With CustomMessageBox
                                         .Line1 = "Software not fully compatible - "
                                         .Line2 = "Calibration not supported in this version."
@@ -144,7 +143,7 @@ Partial Public Class Main
                                     ' with a comma as the decimal separator and commaForDecimal is
                                     ' set. If that also fails, the circulator status is assumed
                                     ' present.
-                                    If Convert.ToDecimal(tempVerNum.Replace(".", ",")) < 2.2 Then
+                                    If Convert.ToDecimal(versionNumber.Replace(".", ",")) < 2.2 Then
                                         circStatusIsPresent = False
                                     Else
                                         circStatusIsPresent = True
@@ -194,59 +193,59 @@ Partial Public Class Main
                     End Try
 
                 ElseIf lastcommand = "hdr" Then
-                    Dim roController As String
+                    Dim headerText As String
                     Dim rowBufArr() As String = Nothing
                     Try
                         ' The header is parsed from ReceivedString, not from the trimmed reply
                         ' passed in.
-                        roController = ReceivedString
+                        headerText = ReceivedString
                         InitMainListViews()
 
-                        roController = roController.Trim()
-                        If roController.IndexOf(Chr(13)) <> -1 Then
+                        headerText = headerText.Trim()
+                        If headerText.IndexOf(ControlChars.Cr) <> -1 Then
                             ' Drops the first line, then looks for the first line with at least
                             ' three comma-separated fields, as long as more than five characters
                             ' remain.
-                            roController = roController.Substring(roController.IndexOf(Chr(13)) + 1)
-                            If roController.IndexOf(Chr(13)) <> -1 Then
-                                Dim singleLine As String = roController.Substring(0, roController.IndexOf(Chr(13)))
-                                roController = roController.Substring(roController.IndexOf(Chr(13)) + 1)
+                            headerText = headerText.Substring(headerText.IndexOf(ControlChars.Cr) + 1)
+                            If headerText.IndexOf(ControlChars.Cr) <> -1 Then
+                                Dim singleLine As String = headerText.Substring(0, headerText.IndexOf(ControlChars.Cr))
+                                headerText = headerText.Substring(headerText.IndexOf(ControlChars.Cr) + 1)
                                 ListView1.Clear()
                                 rowBufArr = singleLine.Split(",")
 
-                                While rowBufArr.Length < 3 And roController.Length > 5
+                                While rowBufArr.Length < 3 And headerText.Length > 5
                                     ' A remaining line without a CR makes Substring throw. The
                                     ' catch below logs it and "hdr" is sent again.
-                                    singleLine = roController.Substring(0, roController.IndexOf(Chr(13)))
-                                    roController = roController.Substring(roController.IndexOf(Chr(13)) + 1)
+                                    singleLine = headerText.Substring(0, headerText.IndexOf(ControlChars.Cr))
+                                    headerText = headerText.Substring(headerText.IndexOf(ControlChars.Cr) + 1)
                                     rowBufArr = singleLine.Split(",")
                                 End While
 
                                 If rowBufArr.Length > 2 Then
-                                    Dim iidx As Integer = 0
+                                    Dim columnIndex As Integer = 0
                                     headerLine = ""
-                                    While iidx < rowBufArr.Length
+                                    While columnIndex < rowBufArr.Length
                                         Dim cHdr As New ColumnHeader
                                         Dim cHdr2 As New ColumnHeader
-                                        rowBufArr(iidx) = rowBufArr(iidx).Trim
-                                        cHdr.Text = rowBufArr(iidx)
+                                        rowBufArr(columnIndex) = rowBufArr(columnIndex).Trim
+                                        cHdr.Text = rowBufArr(columnIndex)
                                         cHdr.Text = cHdr.Text.Replace("_", " ")
-                                        cHdr2.Text = rowBufArr(iidx)
+                                        cHdr2.Text = rowBufArr(columnIndex)
                                         cHdr2.Text = cHdr.Text.Replace("_", " ")
                                         ' The last column whose name contains "emp" becomes
                                         ' tempCIdx. headerLine collects every name with a trailing
                                         ' comma, for example "A,B,C,".
                                         If cHdr.Text.Contains("emp") Then
-                                            tempCIdx = iidx
+                                            tempCIdx = columnIndex
                                         End If
                                         headerLine = headerLine & cHdr.Text & ","
                                         ListView2.Columns.Add(cHdr2)
-                                        ListView2.Columns(iidx).Width = 60
+                                        ListView2.Columns(columnIndex).Width = 60
                                         ListView1.Columns.Add(cHdr)
-                                        ListView1.Columns(iidx).Width = 60
-                                        iidx += 1
+                                        ListView1.Columns(columnIndex).Width = 60
+                                        columnIndex += 1
                                     End While
-                                    iidx = 2
+                                    columnIndex = 2
                                     ' An extra blank column is added to both lists after the data
                                     ' columns.
                                     ListView2.Columns.Add(" ", 60, HorizontalAlignment.Center)
@@ -254,13 +253,13 @@ Partial Public Class Main
                                     ' Columns from index 2 on are sized to their header text, with
                                     ' a 60-pixel minimum. The first two columns keep 60. ListView2
                                     ' copies each width so both lists stay aligned.
-                                    While iidx < ListView1.Columns.Count
-                                        ListView1.Columns(iidx).AutoResize(ColumnHeaderAutoResizeStyle.HeaderSize)
-                                        If ListView1.Columns(iidx).Width < 60 Then
-                                            ListView1.Columns(iidx).Width = 60
+                                    While columnIndex < ListView1.Columns.Count
+                                        ListView1.Columns(columnIndex).AutoResize(ColumnHeaderAutoResizeStyle.HeaderSize)
+                                        If ListView1.Columns(columnIndex).Width < 60 Then
+                                            ListView1.Columns(columnIndex).Width = 60
                                         End If
-                                        ListView2.Columns(iidx).Width = ListView1.Columns(iidx).Width
-                                        iidx += 1
+                                        ListView2.Columns(columnIndex).Width = ListView1.Columns(columnIndex).Width
+                                        columnIndex += 1
                                     End While
                                 End If
                             End If
@@ -312,7 +311,7 @@ Partial Public Class Main
                                 UpdateToolStripProgressBar()
                             ElseIf responseArray.Length = 2 Then
 
-                                Dim cDirs() As String = responseFromLastCommand.Split(Convert.ToChar(13))
+                                Dim cDirs() As String = responseFromLastCommand.Split(ControlChars.Cr)
                                 Dim i As Integer = 0
 
                                 ' File names are the lines before the first line containing "*",
@@ -360,7 +359,7 @@ Partial Public Class Main
                             ' prompt somewhere in the reply. Anything else leaves "si" queued to
                             ' be sent again.
                             If responseArray(0).IndexOf("Sensor Info:") <> -1 And responseFromLastCommand.IndexOf(">") <> -1 Then
-                                sensors = responseFromLastCommand.Split(Chr(13))
+                                sensors = responseFromLastCommand.Split(ControlChars.Cr)
 
                                 If responseFromLastCommand.IndexOf("DPTH") <> -1 Then
                                     hasDepthSensor = True
@@ -466,7 +465,7 @@ Partial Public Class Main
                                 commandsToExecute = ""
                             End If
                         Else
-                            params = responseFromLastCommand.Split(Convert.ToChar(13))
+                            params = responseFromLastCommand.Split(ControlChars.Cr)
                             Dim paramIndex As Integer = 0
                             numberOfSensorParams = 0
                             Call Graphs.InitGraphs()
@@ -483,7 +482,7 @@ Partial Public Class Main
                                     Dim GraphUnit As String = params(paramIndex).Substring(params(paramIndex).LastIndexOf(",") + 1)
                                     Graphs.SetUpGraph(paramIndex, GraphName, GraphUnit)
                                 Else
-                                    Graphs.SetUpGraph(paramIndex, params(paramIndex), CStr(10))
+                                    Graphs.SetUpGraph(paramIndex, params(paramIndex), "10")
                                 End If
                                 numberOfSensorParams += 1
                                 paramIndex += 1
@@ -545,7 +544,7 @@ Partial Public Class Main
                         If responseArray.Length = 4 Then
                             Call InitCalibrateMenu()
                             Call SensorInfo.InitParamTable()
-                            Dim pSensor() As String = responseFromLastCommand.Split(Convert.ToChar(13))
+                            Dim pSensor() As String = responseFromLastCommand.Split(ControlChars.Cr)
                             Dim pSensorIndex As Integer = 0
                             While pSensor(pSensorIndex).IndexOf(">") = -1
                                 pSensor(pSensorIndex) = pSensor(pSensorIndex).Replace("_", " ")
@@ -579,14 +578,13 @@ Partial Public Class Main
                         ' has exactly two DATADELIMITER fields.
                         If responseArray.Length = 2 Then
                             UpdateToolStripProgressBar()
-                            Dim textArrayComma() As String = responseFromLastCommand.Split(Convert.ToChar(","))
+                            Dim textArrayComma() As String = responseFromLastCommand.Split(","c)
                             ' In the second comma field, the file name is the text between the
                             ' first pair of double quotes. Space-separated token 4 is the
                             ' interval, and token 5 equal to "sec" marks it as seconds.
-                            Dim textArrayQuotes() As String = textArrayComma(1).Split(Chr(34))
-                            Dim textArraySpace() As String = textArrayComma(1).Split(Chr(32))
+                            Dim textArrayQuotes() As String = textArrayComma(1).Split(ControlChars.Quote)
+                            Dim textArraySpace() As String = textArrayComma(1).Split(" "c)
 
-                            Dim t1 As Integer = 0, t2 As Integer = 0
 
                             logFileName = textArrayQuotes(1)
 

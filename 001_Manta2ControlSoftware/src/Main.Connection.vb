@@ -268,8 +268,8 @@ Partial Public Class Main
 			Dim oRegKey As Microsoft.Win32.RegistryKey
 			Dim PortsFound As String
 			Dim PortFound As String
-			Dim BTport As String
-			Dim BToutport As String
+			Dim listedPort As String
+			Dim portInList As String
 
 			oRegKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("HARDWARE\DEVICEMAP\SERIALCOMM\", False)
 			PortsFound = ""
@@ -301,12 +301,12 @@ Partial Public Class Main
 				' "nextport", and the branch below wraps to the first port and counts one more
 				' full pass.
 				If fromPortSelection = False Then
-					For Each BTport In PortsString
-						If currentPort = BTport Then
+					For Each listedPort In PortsString
+						If currentPort = listedPort Then
 							currentPort = "nextport"
 						Else
 							If currentPort = "nextport" Then
-								currentPort = BTport
+								currentPort = listedPort
 								Exit For
 							End If
 						End If
@@ -327,15 +327,15 @@ Partial Public Class Main
 					Else
 						errorNotShown = 0
 						initTimeoutTimer.Start()
-						For Each BToutport In PortsString
-							currentPort = BToutport
+						For Each portInList In PortsString
+							currentPort = portInList
 							Exit For
 						Next
 					End If
 				ElseIf currentPort = "nextport" Then
 					portOpenCount += 1
-					For Each BToutport In PortsString
-						currentPort = BToutport
+					For Each portInList In PortsString
+						currentPort = portInList
 						Exit For
 					Next
 				End If
@@ -345,13 +345,13 @@ Partial Public Class Main
 				If Not currentPort.IndexOf("COM") = -1 Then
 					Try
 
-						Dim portFound2 As Object = False
-						For Each BToutport In PortsString
-							If currentPort = BToutport Then
-								portFound2 = True
+						Dim portListed As Boolean = False
+						For Each portInList In PortsString
+							If currentPort = portInList Then
+								portListed = True
 							End If
 						Next
-						If Not portFound2 Then
+						If Not portListed Then
 							fromPortSelection = False
 							currentPort = "nextport"
 							Exit Sub
@@ -545,7 +545,7 @@ Partial Public Class Main
 				While Not iar.IsCompleted
 					Thread.Sleep(10)
 				End While
-				Dim rxString As String = ListView1.EndInvoke(iar)
+				ListView1.EndInvoke(iar)
 
 			End If
 		Catch ex As System.Threading.ThreadAbortException

@@ -50,13 +50,10 @@ Partial Public Class Main
                     fileNameToGet = stringOfFilesToGet
                 End If
                 fileNameToGet = fileNameToGet.Trim
-                Dim len As Object = fileNameToGet.Length
                 ' A name that still holds a line feed loses only its first character; a line feed
                 ' further in is kept.
-                If fileNameToGet.IndexOf(Chr(10)) <> -1 Then
+                If fileNameToGet.IndexOf(ControlChars.Lf) <> -1 Then
                     fileNameToGet = fileNameToGet.Substring(1)
-                Else
-                    len = fileNameToGet.Length
                 End If
 
                 ' fileLocation stays empty unless an export folder is set; the file is written
@@ -67,7 +64,7 @@ Partial Public Class Main
 
                 ' The file name becomes the first line of the content, so the saved file starts
                 ' with its own name.
-                fileStr = fileNameToGet + Chr(13) + Chr(10) + fileStr
+                fileStr = fileNameToGet + vbCrLf + fileStr
                 If File.Exists(fileLocation) Then File.Delete(fileLocation)
 
                 If viewingFiles And Not viewFileFormShowing Then
@@ -78,11 +75,11 @@ Partial Public Class Main
 
                     ' Skips that prepended name line. Cutting after the CR leaves the LF at the
                     ' start of the text.
-                    fileStr = fileStr.Substring(fileStr.IndexOf(Chr(13)) + 1)
+                    fileStr = fileStr.Substring(fileStr.IndexOf(ControlChars.Cr) + 1)
                     ' If "#DATA" appears anywhere in the file, one more line is dropped before the
                     ' rows go to the viewer.
                     If fileStr.IndexOf("#DATA") <> -1 Then
-                        fileStr = fileStr.Substring(fileStr.IndexOf(Chr(13)) + 1)
+                        fileStr = fileStr.Substring(fileStr.IndexOf(ControlChars.Cr) + 1)
                     End If
                     viewFileForm.FillListView(fileStr)
                     viewFileForm.Show()
@@ -411,7 +408,7 @@ Partial Public Class Main
                     ' Yes means the dialog took the PC clock. Both results send the time, but only
                     ' Yes shows the synced notice.
                     If ret = DialogResult.OK Or ret = DialogResult.Yes Then
-                        commandsToExecute = "time " + DateTimeSet.Hour.Text.ToString + " " + DateTimeSet.Minute.Text.ToString + " " + DateTimeSet.Second.Text.ToString + "|date " + DateTimeSet.Year.Text.ToString + " " + DateTimeSet.Month.Text.ToString + " " + DateTimeSet.Day.Text.ToString + "|wconfig"
+                        commandsToExecute = "time " + DateTimeSet.Hour.Text + " " + DateTimeSet.Minute.Text + " " + DateTimeSet.Second.Text + "|date " + DateTimeSet.Year.Text + " " + DateTimeSet.Month.Text + " " + DateTimeSet.Day.Text + "|wconfig"
                         SendSerialData(commandsToExecute.Substring(0, commandsToExecute.IndexOf("|")))
                         If ret = DialogResult.Yes Then
                             CustomMessageBox.autoClose = True
@@ -448,8 +445,7 @@ Partial Public Class Main
         CustomScroll.Text = ""
     End Sub
     Private Sub CustomScroll_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles CustomScroll.KeyUp
-        ' 13 is the Enter key.
-        If e.KeyValue = 13 Then
+        If e.KeyValue = Keys.Enter Then
             ' Text already ending in "sec" is a value applied earlier, so pressing Enter again
             ' does not parse it.
             If CustomScroll.Text.Length > 0 And CustomScroll.Text.IndexOf("sec") = -1 Then

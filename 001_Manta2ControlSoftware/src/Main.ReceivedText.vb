@@ -184,7 +184,7 @@ Partial Public Class Main
                                 gotResponseFromDebug = True
                                 ReceivedString = ""
                                 debugStep += 1
-                            ElseIf ReceivedString.IndexOf(System.Convert.ToChar(">")) <> -1 Then
+                            ElseIf ReceivedString.IndexOf(">"c) <> -1 Then
                                 ExecuteAsyncCommands(ReceivedString)
                                 ReceivedString = ""
                             ElseIf commandsToExecute.StartsWith("snapshot") Then
@@ -305,7 +305,7 @@ Partial Public Class Main
                                 HandleError("Rx " + ReceivedString, New Exception("No Error"), TRACEONLY)
                                 ExecuteAsyncCommands(ReceivedString)
                                 ReceivedString = ""
-                            ElseIf (ReceivedString.IndexOf(System.Convert.ToChar("?"))) <> -1 And ReceivedString.IndexOf("#TEXT") = -1 Then
+                            ElseIf (ReceivedString.IndexOf("?"c)) <> -1 And ReceivedString.IndexOf("#TEXT") = -1 Then
                                 HandleError("Throwing away " + ReceivedString, New Exception("No Error"), TRACEONLY)
                                 If (commandsToExecute.IndexOf("|") <> -1) Then
                                     SendSerialData(commandsToExecute.Substring(0, commandsToExecute.IndexOf("|")))
@@ -329,7 +329,7 @@ Partial Public Class Main
                         ' The newest reply goes to the top of the list.
                         CommandPrompt.ListBox2.Items.Insert(0, Now.ToLongTimeString + ":  " + ReceivedString.Substring(0, indexOfNewline))
                     Else
-                        If ReceivedString.IndexOf(System.Convert.ToChar("?")) <> -1 And ReceivedString.IndexOf("#TEXT") = -1 Then
+                        If ReceivedString.IndexOf("?"c) <> -1 And ReceivedString.IndexOf("#TEXT") = -1 Then
                             HandleError("Throwing away " + ReceivedString, New Exception("No Error"), TRACEONLY)
                             If (commandsToExecute.IndexOf("|") <> -1) Then
                                 SendSerialData(commandsToExecute.Substring(0, commandsToExecute.IndexOf("|")))

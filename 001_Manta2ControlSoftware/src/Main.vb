@@ -190,7 +190,7 @@ Partial Public Class Main
                 If gpsActive Then
                     textWriter.Write(",," & GPSForm.UTCTimeLabel.Text & "," & GPSForm.LatitudeLabel.Text & "," & GPSForm.LongitudeLabel.Text)
                 End If
-                textWriter.Write(Chr(13) & Chr(10))
+                textWriter.Write(vbCrLf)
                 textWriter.Flush()
                 textWriter.Close()
             End If
@@ -253,13 +253,13 @@ Partial Public Class Main
                         ' A preset matches when its leading number equals hours (or minutes when
                         ' under an hour) and the rest of its text equals UOM exactly.
                         testString = toolStrip.Text.Substring(0, toolStrip.Text.IndexOf(" "))
-                        Dim num As Integer
+                        Dim intervalNumber As Integer
                         If hours > 0 Then
-                            num = hours
+                            intervalNumber = hours
                         Else
-                            num = minutes
+                            intervalNumber = minutes
                         End If
-                        If testString = num.ToString Then
+                        If testString = intervalNumber.ToString Then
                             If UOM = toolStrip.Text.Substring(toolStrip.Text.IndexOf(" ") + 1) Then
                                 toolStrip.Checked = True
                                 intervalIsNew = True
@@ -268,9 +268,9 @@ Partial Public Class Main
                                         ' The log interval is always sent in minutes, so an hour
                                         ' preset is multiplied by 60: "2 hours" sends "log -i
                                         ' 120".
-                                        Me.commandsToExecute = "scroll -off|log -i " & (num * 60) & "|wconfig|scroll -on -t " & savedSettings.ScrollInterval.ToString
+                                        Me.commandsToExecute = "scroll -off|log -i " & (intervalNumber * 60) & "|wconfig|scroll -on -t " & savedSettings.ScrollInterval.ToString
                                     Else
-                                        Me.commandsToExecute = "scroll -off|log -i " & num & "|wconfig|scroll -on -t " & savedSettings.ScrollInterval.ToString
+                                        Me.commandsToExecute = "scroll -off|log -i " & intervalNumber & "|wconfig|scroll -on -t " & savedSettings.ScrollInterval.ToString
                                     End If
                                     ' Only the first segment, "scroll -off", is sent here. The
                                     ' remaining steps stay in commandsToExecute.
@@ -386,7 +386,7 @@ Partial Public Class Main
                         writeParams = writeParams.Trim(",")
                         ' With nothing checked, writeParams is empty and params holds a single
                         ' empty string while numberOfSensorParams is 0.
-                        Me.params = writeParams.Split(Convert.ToChar(","))
+                        Me.params = writeParams.Split(","c)
                         ' Existing parameters are deleted before the new list is written, and
                         ' wconfig, p and hdr follow.
                         writeParams = "p -del -all" & "|writeparameters " & writeParams & "|wconfig|p|hdr"
@@ -408,14 +408,12 @@ Partial Public Class Main
 
     Private Sub AddToMainListViewItem(ByVal itemText As String)
         Dim listViewString As String
-        Dim firstChar As Char
         Dim commaInd As Integer
 
         If itemText.Length > 0 Then
-            firstChar = itemText(0)
             ' Each Trim removes only its own character from the ends. In this order a trailing
             ' CRLF is stripped: "x" & vbCrLf ends as "x".
-            itemText = itemText.Trim(Chr(12)).Trim(Chr(10)).Trim(Chr(13))
+            itemText = itemText.Trim(ControlChars.FormFeed).Trim(ControlChars.Lf).Trim(ControlChars.Cr)
             itemText = itemText.Trim(">")
             itemText = itemText.Trim("?")
         End If
@@ -439,7 +437,6 @@ Partial Public Class Main
     End Sub
 
     Private Sub InitMainListViews()
-        Dim index As Integer = 0
         ' Both lists lose all columns and rows, and only Date and Time columns are re-added here.
         ListView2.Columns.Clear()
         ListView2.Items.Clear()
