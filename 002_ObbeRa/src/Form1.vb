@@ -136,30 +136,29 @@ Public Class Form1
                 End If
 
                 ' Get the SN
-                Dim cr As String = Chr(13) + Chr(10)
-                Dim AStr As String
+                Dim cr As String = vbCrLf
+                Dim reply As String
 
                 ' shake out response
-                AStr = Query(cr)
+                reply = Query(cr)
                 ' Each call sends CR LF plus the appended CR LF and waits for a prompt, so stale
                 ' input is read off before real commands.
-                AStr = Query(cr)
+                reply = Query(cr)
 
                 ' Then make sure we're not in raw register mode
-                AStr = Query("exit")
+                reply = Query("exit")
 
                 ' turn off screen probing
-                AStr = Query("scr -off")
+                reply = Query("scr -off")
 
                 ' read device SN
-                AStr = Query("sn")
-                AStr.Substring(0, 3)
+                reply = Query("sn")
 
                 ' Option Compare Text makes this "=" case-insensitive. A reply under 3 characters
                 ' throws here, and the Catch reports a connection error.
-                If AStr.Substring(0, 3) = "SN=" Then
+                If reply.Substring(0, 3) = "SN=" Then
                     ' capture device SN
-                    mySN = AStr.Substring(3, 8)
+                    mySN = reply.Substring(3, 8)
                     SNEdit.Text = mySN
                 Else
                     MessageBox.Show("Unable to read device serial number!")
@@ -192,13 +191,10 @@ Public Class Form1
     ''' Nothing.
     ''' </summary>
     Private Function Query(Data As String) As String
-        Dim timed_out As Boolean
-        Dim Results As String
         Dim totalresults As String
 
         totalresults = ""
         Try
-            Dim replyText As String = ""
             If Data.Length = 0 Then
                 Return "N/A"
             End If
@@ -330,13 +326,6 @@ Public Class Form1
         Try
             ' Enter probe mode.
             Query("pt " + ComboBox2.Text)
-            Select Case Results
-                Case "STOP"
-                Case "STOP"
-                Case "STOP"
-                Case "STOP"
-                Case "STOP"
-            End Select
             Results = Query("exit")
         Catch ex As Exception
             MessageBox.Show("Error occurred, check connection")
@@ -359,13 +348,6 @@ Public Class Form1
         Try
             ' Enter probe mode.
             Query("pt " + ComboBox2.Text)
-            Select Case Results
-                Case "STOP"
-                Case "STOP"
-                Case "STOP"
-                Case "STOP"
-                Case "STOP"
-            End Select
 
 
             ' Write the coefficients to flash, return
@@ -402,7 +384,7 @@ Public Class Form1
 
     Private Sub Button4_Click(sender As Object, e As EventArgs) Handles Button4.Click
         'This section obtains the titles in your registry and determines if there contains a "Serial Indexed" character 
-        Dim Tempstrings As String
+        Dim valueName As String
         Dim RegKey As Microsoft.Win32.RegistryKey
         RegKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey("HARDWARE\DEVICEMAP\SERIALCOMM\", False)
 
@@ -413,11 +395,11 @@ Public Class Form1
             Return
         End If
 
-        For Each Tempstrings In RegKey.GetValueNames()
+        For Each valueName In RegKey.GetValueNames()
             ' IndexOf is case-sensitive, so only value names containing "Serial" exactly are
             ' listed. The listed entries are the port names stored as the values' data.
-            If Tempstrings.IndexOf("Serial") <> -1 Then
-                ComboBox1.Items.Add(RegKey.GetValue(Tempstrings))
+            If valueName.IndexOf("Serial") <> -1 Then
+                ComboBox1.Items.Add(RegKey.GetValue(valueName))
             End If
         Next
     End Sub
@@ -471,13 +453,11 @@ Public Class Form1
         ' Create a new web request using the login URL
         Dim request As HttpWebRequest = WebRequest.Create(loginURL)
         ' Build basic login data.
-        Dim sq As String = Chr(34)
         Dim loginData As String = New JObject(New JProperty("username", user), New JProperty("password", pass)).ToString(Formatting.None)
 
         ' Encode it as UTF8
         Dim byteArray As Byte() = Encoding.UTF8.GetBytes(loginData)
         Dim myString As String = ""
-        Dim responseString As String
 
         ' Initialize request headers
         request.Method = "POST"
@@ -525,8 +505,7 @@ Public Class Form1
             TokenText.Text = accessToken
 
         Catch ex As Exception
-            responseString = myString
-            Return responseString
+            Return myString
         End Try
 
 
@@ -557,9 +536,6 @@ Public Class Form1
         End Try
 
         Try
-            Dim coefSetValues As String
-
-
             ' Parse JSON
             Dim coefSets As List(Of JToken) = JObject.Parse(myString).SelectToken("Items").Children().ToList()
             For Each coefSetToken As JToken In coefSets
@@ -652,10 +628,10 @@ Public Class Form1
             For Each coefSet As JToken In coefSets
                 Dim coefSetDefinition As JObject = JObject.Parse(coefSet.ToString())
 
-                Dim cFTmp As String = coefSetDefinition.SelectToken("coefficientType").Value(Of String)
+                Dim coefType As String = coefSetDefinition.SelectToken("coefficientType").Value(Of String)
                 ' "A#B" gives category "A" and sub-category "B". Parts after a second '#' are
                 ' ignored, and a type with no '#' throws, so the method returns False.
-                Dim coefBits As String() = cFTmp.Split("#")
+                Dim coefBits As String() = coefType.Split("#")
                 Dim coefCat As String = coefBits(0)
                 Dim coefSubCat As String = coefBits(1)
 
@@ -730,11 +706,11 @@ Public Class Form1
         For Each coefset In coefValues.Keys
             CoefSubCatList.Items.Add(coefset)
             Dim coefdict As Dictionary(Of String, CoefPair) = coefStorage(cat)(coefset)
-            display_txt = display_txt + "==" + coefset + "==" + Chr(13) + Chr(10)
+            display_txt = display_txt + "==" + coefset + "==" + vbCrLf
 
             For Each cf In coefdict.Keys
                 Dim cp As CoefPair = coefdict(cf)
-                display_txt = display_txt + cf + ": value: " + cp.value + " regid: " + cp.regid + Chr(13) + Chr(10)
+                display_txt = display_txt + cf + ": value: " + cp.value + " regid: " + cp.regid + vbCrLf
             Next
 
         Next
@@ -783,7 +759,6 @@ Public Class Form1
             For Each cf In coefdict.Keys
                 Dim cp As CoefPair = coefdict(cf)
                 Dim regid As Integer
-                Dim somestring As String
                 Dim result As String
 
                 ' A regid that is not an integer throws FormatException here, which the Catch
@@ -811,7 +786,7 @@ Public Class Form1
     End Sub
 
 
-    Private Sub PictureBox1_Click(sender As Object, e As EventArgs) Handles LogoBox.Click
+    Private Sub LogoBox_Click(sender As Object, e As EventArgs) Handles LogoBox.Click
 
     End Sub
 End Class

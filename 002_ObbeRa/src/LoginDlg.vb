@@ -8,8 +8,6 @@ Public Class LoginDlg
         Application.DoEvents()
 
         Try
-            Dim email As String = emailBox.Text
-            Dim pw As String = passBox.Text
             Dim msg As String = Form1.GetAuthToken(emailBox.Text, passBox.Text)
             ProgressLabel.Text = msg
             If (msg = "Success") Then
